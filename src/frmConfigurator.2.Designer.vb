@@ -1,0 +1,57 @@
+Partial Class frmConfigurator
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DataGridView_Zone As DataGridView
+    Friend WithEvents Panel4 As Panel
+    Friend WithEvents lb_Imei_Inf As Label
+    Friend WithEvents lb_IMEI As Label
+    Friend WithEvents lb_ModulVer_inf As Label
+    Friend WithEvents lb_ModulVers As Label
+    Friend WithEvents lb_Modul_Inf As Label
+    Friend WithEvents lb_Modul As Label
+    Friend WithEvents Panel2 As Panel
+    Friend WithEvents Panel5 As Panel
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Ch_INDELAY As CheckBox
+    Friend WithEvents Ch_ATZ As CheckBox
+    Friend WithEvents Ch_SIREN_ON_ENTRY As CheckBox
+    Friend WithEvents Ch_DISABLE_LOST_STAY As CheckBox
+    Friend WithEvents Ch_ENABLE_SIREN_ALARM_BUTTON As CheckBox
+    Friend WithEvents Ch_PARALLEL As CheckBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPageZones As TabPage
+    Friend WithEvents TabPageUsers As TabPage
+    Friend WithEvents lb_brsh As Label
+    Friend WithEvents lb_brsh_inf As Label
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents txb_SIREN_ALARM_TIME_ON As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents txb_SIREN_ALARM_TIME_OFF As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents txb_SIREN_ALARM_TIME As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents lb_section_state_8 As Label
+    Friend WithEvents lb_section_state_7 As Label
+    Friend WithEvents lb_section_state_6 As Label
+    Friend WithEvents lb_section_state_5 As Label
+    Friend WithEvents lb_section_state_4 As Label
+    Friend WithEvents lb_section_state_3 As Label
+    Friend WithEvents lb_section_state_2 As Label
+    Friend WithEvents lb_section_state_1 As Label
+    Friend WithEvents USERNUM As DataGridViewTextBoxColumn
+    Friend WithEvents PWD As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn1 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridView_Users As DataGridView
+    Friend WithEvents DataGridViewTextBoxColumn2 As DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As DataGridViewTextBoxColumn
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents bt_save_ui As Button
+    Friend WithEvents Ch_USER_INTERFACE_ENABLE As CheckBox
+    Friend WithEvents Panel_Signal_Livel As Panel
+    Friend WithEvents TabControl As System.Windows.Forms.TabControl
+    Friend WithEvents GroupBox_SIM As GroupBox
+    Friend WithEvents RadioButton_Activ_SIM2 As RadioButton
+    Friend WithEvents RadioButton_Activ_SIM1 As RadioButton
+End Class
