@@ -17,8 +17,8 @@ Public Module LoggerModule
 
             Dim logEntry As String = $"{DateTime.Now.ToString("HH:mm:ss")} - {message}"
             File.AppendAllText(logFilePath, logEntry & Environment.NewLine)
-        Catch
-
+        Catch ex As Exception
+            Console.WriteLine($"Ошибка логирования: {ex.Message}")
         End Try
     End Sub
 End Module

@@ -127,20 +127,20 @@ Partial Public Class frmConfigurator
 
         Select Case result.DONE
             Case 1
-                If SState = SectionState.Disarmed Then
-                    SaveSectionConrolState(SectionNum, SectionState.Armed)
+                If SState = ZenlaRia.SectionState.Disarmed Then
+                    SaveSectionConrolState(SectionNum, ZenlaRia.SectionState.Armed)
                     MessageBox.Show($"Раздел №{SectionNum} поставлен на охрану.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Else
-                    SaveSectionConrolState(SectionNum, SectionState.Disarmed)
+                    SaveSectionConrolState(SectionNum, ZenlaRia.SectionState.Disarmed)
                     MessageBox.Show($"Раздел №{SectionNum} снят с охраны.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             Case 2
                 Select Case result.EVT
                     ' R772 and E772 both record the section as armed without showing a message.
                     Case "R772"
-                        SaveSectionConrolState(SectionNum, SectionState.Armed)
+                        SaveSectionConrolState(SectionNum, ZenlaRia.SectionState.Armed)
                     Case "E772"
-                        SaveSectionConrolState(SectionNum, SectionState.Armed)
+                        SaveSectionConrolState(SectionNum, ZenlaRia.SectionState.Armed)
                     Case "R773"
                         ' Answering No leaves the saved state unchanged. A Yes reruns the whole
                         ' command, splash screen included.
@@ -153,3 +153,8 @@ Partial Public Class frmConfigurator
         End Select
     End Sub
 End Class
+
+Public Enum SectionState
+    Disarmed = 0
+    Armed = 1
+End Enum

@@ -6,16 +6,6 @@ Partial Public Class frmConfigurator
     Inherits Form
 
     ''' <summary>
-    ''' ERR_CODE -1 means no result has arrived yet; Action starts with it and with the timeout text
-    ''' in DEF.
-    ''' </summary>
-    Private Class ActionRes
-        Public EVT As String
-        Public DEF As String
-        Public ERR_CODE As Integer
-        Public DONE As Integer
-    End Class
-    ''' <summary>
     ''' Queues the command, then polls once per second, at most 60 times. A timeout, a rejected
     ''' command or an exception all return with ERR_CODE still -1.
     ''' </summary>

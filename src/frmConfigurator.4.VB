@@ -21,6 +21,10 @@ Partial Public Class frmConfigurator
         Public Property SUBNAME As String
         Public Property VAL As Integer
     End Class
+    ''' <summary>
+    ''' ERR_CODE -1 means no result has arrived yet; Action starts with it and with the timeout text
+    ''' in DEF.
+    ''' </summary>
     Public Class ActionRes
         Public Property EVT As String
         Public Property DONE As Integer
@@ -339,7 +343,7 @@ Partial Public Class frmConfigurator
                 Dim row As DataGridViewRow = dgv.Rows(e.RowIndex)
                 If TypeOf row.Cells(e.ColumnIndex) Is DataGridViewCheckBoxCell Then
                     Dim checkBoxCell As DataGridViewCheckBoxCell = CType(row.Cells(e.ColumnIndex), DataGridViewCheckBoxCell)
-                    If Not IsDBNull(checkBoxCell) AndAlso Convert.ToBoolean(checkBoxCell.Value) Then
+                    If Not IsDBNull(checkBoxCell) AndAlso System.Convert.ToBoolean(checkBoxCell.Value) Then
                         For Each cell As DataGridViewCell In row.Cells
                             If TypeOf cell Is DataGridViewCheckBoxCell AndAlso Not cell.Equals(checkBoxCell) Then
                                 cell.Value = False

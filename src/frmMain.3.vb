@@ -540,7 +540,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub MenuItem_MobileAppConfig_Click(sender As Object, e As EventArgs) Handles MenuItem_MobileAppConfig.Click
-        Using dlg As New frmMobileApp()
+        Using dlg As New DraroVex_Admin.frmMobileApp()
             dlg.ShowDialog()
         End Using
     End Sub

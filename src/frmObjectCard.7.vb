@@ -144,4 +144,16 @@ Partial Public Class frmObjectCard
         Return Result
     End Function
 
+    ' Шагает ProgressBar на stepValue, пока вызывающий не выставит stopFlag (он виден по ссылке),
+    ' затем заполняет его до maxValue.
+    Private Sub SimulateLongTask(ByRef stopFlag As Boolean, stepValue As Integer, maxValue As Integer)
+        Do
+            System.Threading.Thread.Sleep(100)
+            If Not IsHandleCreated OrElse IsDisposed Then Exit Do
+            Dim done As Boolean = stopFlag
+            Invoke(Sub() ProgressBar.Value = If(done, maxValue, Math.Min(maxValue - 1, ProgressBar.Value + stepValue)))
+            If done Then Exit Do
+        Loop
+    End Sub
+
 End Class

@@ -1,5 +1,5 @@
 Imports ZenlaRia
-Namespace Global.DraroVex_Admin
+Namespace DraroVex_Admin
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmMobileApp
     Inherits System.Windows.Forms.Form

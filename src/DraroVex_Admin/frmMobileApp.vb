@@ -7,7 +7,7 @@ Imports System.Text
 Imports System.Text.Json
 Imports Microsoft.Data.SqlClient
 Imports Newtonsoft.Json.Linq
-Namespace Global.DraroVex_Admin
+Namespace DraroVex_Admin
 Public Class frmMobileApp
     Dim MobileAppConString As String = New ConnectionString().MobAppConnString
     Private _id As Integer
