@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Runtime.CompilerServices
 
 <Assembly: AssemblyTitle("ZenlaRia")>
 <Assembly: AssemblyDescription("Клиент станции мониторинга GSM-модулей охраны")>
@@ -7,3 +8,4 @@ Imports System.Reflection
 <Assembly: AssemblyCopyright("Copyright © ZenlaRia 2026")>
 <Assembly: AssemblyVersion("1.0.0.0")>
 <Assembly: AssemblyFileVersion("1.0.0.0")>
+<Assembly: InternalsVisibleTo("ZenlaRia.Tests")>

@@ -1,0 +1,94 @@
+Imports System.Reflection
+Imports System.Threading
+
+' Запускает программу так, как её запускает пользователь (My.MyApplication на своём STA-потоке),
+' один раз на все тесты; тесты работают с её окнами.
+Public Class ProgramFixture
+    Implements IDisposable
+
+    ' Окна, открытые к моменту появления окна входа.
+    Public ReadOnly StartForms As New List(Of Form)
+
+    Public Sub New()
+        Dim t As New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
+        t.SetApartmentState(ApartmentState.STA)
+        t.IsBackground = True
+        t.Start()
+        WaitFor(Of frmLogin)()
+        StartForms.AddRange(Ui.OpenForms())
+        Ui.Main = StartForms.OfType(Of frmMain).First()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ui.Post(Sub() Application.Exit())
+    End Sub
+End Class
+
+<CollectionDefinition("Program")>
+Public Class ProgramCollection
+    Implements ICollectionFixture(Of ProgramFixture)
+End Class
+
+' Действия на потоке программы, ожидание окон и ответы на MessageBox.
+Public Module Ui
+    Public Main As Form
+
+    Public Function OpenForms() As List(Of Form)
+        Do
+            Try
+                Return Application.OpenForms.Cast(Of Form).ToList()
+            Catch ex As InvalidOperationException
+            End Try
+        Loop
+    End Function
+
+    Public Function OnUi(Of T)(f As Func(Of T)) As T
+        Return CType(Main.Invoke(f), T)
+    End Function
+
+    Public Sub OnUi(a As Action)
+        Main.Invoke(a)
+    End Sub
+
+    ' Для действий, открывающих модальные окна: не ждёт их конца.
+    Public Sub Post(a As Action)
+        Main.BeginInvoke(a)
+    End Sub
+
+    Public Function WaitUntil(condition As Func(Of Boolean), Optional seconds As Integer = 30) As Boolean
+        Dim until = Date.Now.AddSeconds(seconds)
+        While Date.Now < until
+            If condition() Then Return True
+            Thread.Sleep(100)
+        End While
+        Return False
+    End Function
+
+    Public Function WaitFor(Of T As Form)(Optional seconds As Integer = 30) As T
+        Dim found As T = Nothing
+        Assert.True(WaitUntil(Function()
+                                  found = OpenForms().OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                                  Return found IsNot Nothing
+                              End Function, seconds), $"Окно {GetType(T).Name} не открылось")
+        Return found
+    End Function
+
+    ' Ждёт MessageBox, закрывает его ответом answer и возвращает его текст.
+    Public Function Answer(answerResult As DialogResult, Optional seconds As Integer = 30) As String
+        Dim box As Form = Nothing
+        Assert.True(WaitUntil(Function()
+                                  box = OpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                                  Return box IsNot Nothing
+                              End Function, seconds), "Сообщение не появилось")
+        Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box))
+        OnUi(Sub() box.DialogResult = answerResult)
+        WaitUntil(Function() Not box.Visible, 10)
+        Return text
+    End Function
+
+    ' Значение закрытого поля или свойства формы.
+    Public Function Field(Of T)(target As Object, name As String) As T
+        Dim f = target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Return CType(OnUi(Function() f.GetValue(target)), T)
+    End Function
+End Module
