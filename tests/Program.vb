@@ -6,17 +6,26 @@ Imports System.Threading
 Public Class ProgramFixture
     Implements IDisposable
 
-    ' Окна, открытые к моменту появления окна входа.
+    ' Окна, открытые к моменту появления окна входа, и было ли окно входа модальным.
     Public ReadOnly StartForms As New List(Of Form)
+    Public ReadOnly LoginWasModal As Boolean
 
     Public Sub New()
         Dim t As New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
         t.SetApartmentState(ApartmentState.STA)
         t.IsBackground = True
         t.Start()
-        WaitFor(Of frmLogin)()
+        Dim login = WaitFor(Of frmLogin)()
         StartForms.AddRange(Ui.OpenForms())
         Ui.Main = StartForms.OfType(Of frmMain).First()
+        LoginWasModal = OnUi(Function() login.Modal)
+        ' Входит пользователь из seed.sql: дальше тесты работают в главном окне.
+        OnUi(Sub()
+                 login.TextBoxEmail.Text = "user@zenlaria.local"
+                 login.TextBoxPassword.Text = "secret"
+                 login.btnLogin.PerformClick()
+             End Sub)
+        WaitUntil(Function() OnUi(Function() CType(Main, frmMain).DataGridView_Moduls.Rows.Count) > 0)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -11,7 +11,7 @@ Public Class StartTests
         Dim main = program.StartForms.OfType(Of frmMain).Single()
         Dim login = program.StartForms.OfType(Of frmLogin).Single()
         Assert.Same(main, OnUi(Function() ZenlaRia.My.MyProject.Forms.frmMain))
-        Assert.True(OnUi(Function() login.Modal))
+        Assert.True(program.LoginWasModal)
         Assert.Contains("ZenlaRia Версия: 1.0.0.0", OnUi(Function() login.LabelProductName.Text))
     End Sub
 End Class
