@@ -9,12 +9,13 @@ Public Class ProgramFixture
     ' Окна, открытые к моменту появления окна входа, и было ли окно входа модальным.
     Public ReadOnly StartForms As New List(Of Form)
     Public ReadOnly LoginWasModal As Boolean
+    Private ReadOnly uiThread As Thread
 
     Public Sub New()
-        Dim t As New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
-        t.SetApartmentState(ApartmentState.STA)
-        t.IsBackground = True
-        t.Start()
+        uiThread = New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
         Dim login = WaitFor(Of frmLogin)()
         StartForms.AddRange(Ui.OpenForms())
         Ui.Main = StartForms.OfType(Of frmMain).First()
@@ -29,7 +30,9 @@ Public Class ProgramFixture
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' Программа закрывается сама, до выгрузки домена тестов.
         Ui.Post(Sub() Application.Exit())
+        uiThread.Join(30000)
     End Sub
 End Class
 
