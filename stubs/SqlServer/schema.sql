@@ -34,7 +34,7 @@ CREATE TABLE tbl_USER_SH (
     ENA   int DEFAULT 0,                      -- 0 not confirmed, 1 confirmed, 3 reset confirmed
     PCN   int DEFAULT 0                       -- 0 = no station
 );
-CREATE INDEX ix_user_sh_email ON tbl_USER_SH (EMAIL);
+CREATE UNIQUE INDEX ix_user_sh_email ON tbl_USER_SH (EMAIL);
 CREATE INDEX ix_user_sh_token ON tbl_USER_SH (TOKEN);
 
 -- ---------------------------------------------------------------- modules

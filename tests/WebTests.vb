@@ -1,0 +1,176 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Http
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports Microsoft.Data.SqlClient
+
+' Письма, ссылки подтверждения и сброса пароля, проверка порта: через окно входа и окно DraroVex.
+<Collection("Program")>
+Public Class WebTests
+    Implements IDisposable
+
+    Private Shared ReadOnly Outbox As String = Path.Combine(If(Environment.GetEnvironmentVariable("ZR_RUN"), "/tmp/zenlaria-run"), "outbox")
+    Private ReadOnly Before As String() = Mails()
+    Private ReadOnly SavedLogin As String = ZenlaRia.My.MySettings.Default.UserLogin
+    Private Login As frmLogin
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Login IsNot Nothing Then OnUi(Sub() Login.Close())
+        ZenlaRia.My.MySettings.Default.UserLogin = SavedLogin
+        ZenlaRia.My.MySettings.Default.Save()
+    End Sub
+
+    Private Shared Function Mails() As String()
+        Return If(Directory.Exists(Outbox), Directory.GetFiles(Outbox), New String() {})
+    End Function
+
+    ' Текст единственного нового письма на адрес email.
+    Private Function MailTo(email As String) As String
+        Return File.ReadAllText(Mails().Except(Before).Single(Function(f) f.Contains("_" & email)))
+    End Function
+
+    Private Shared Function Open(link As String) As Boolean
+        Using client As New HttpClient()
+            Return client.GetAsync(link).Result.IsSuccessStatusCode
+        End Using
+    End Function
+
+    Private Shared Sub Exec(sql As String, ParamArray values As Object())
+        Using cnn As New SqlConnection(New ZenlaRia.ConnectionString().ConnectopnString)
+            cnn.Open()
+            Using cmd As New SqlCommand(sql, cnn)
+                For i = 0 To values.Length - 1
+                    cmd.Parameters.AddWithValue("@p" & i, values(i))
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    Private Function OpenLogin() As frmLogin
+        Post(Sub()
+                 Using f As New frmLogin()
+                     f.ShowDialog()
+                 End Using
+             End Sub)
+        Login = WaitFor(Of frmLogin)()
+        Return Login
+    End Function
+
+    Private Shared Sub Enter(f As frmLogin, email As String, password As String, button As Button)
+        OnUi(Sub()
+                 f.TextBoxEmail.Text = email
+                 f.TextBoxPassword.Text = password
+                 f.TextBoxConfirmPassword.Text = password
+                 button.PerformClick()
+             End Sub)
+    End Sub
+
+    Private Shared Sub ClickRegistration(f As frmLogin)
+        OnUi(Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).
+                 Invoke(f.LinkLabelRegistration, {New LinkLabelLinkClickedEventArgs(f.LinkLabelRegistration.Links(0))}))
+    End Sub
+
+    Private Shared Sub AssertLoggedIn(f As frmLogin, pcn As Integer)
+        Assert.True(WaitUntil(Function() OnUi(Function() Not f.Visible)), "Окно входа не закрылось")
+        Assert.Equal(pcn, OnUi(Function() f.loginResult))
+    End Sub
+
+    <Fact>
+    Public Sub Register_MailedLinkConfirmsAccount_ThenLoginPasses()
+        Dim email = $"reg{Date.Now.Ticks}@zenlaria.local"
+        Try
+            Dim f = OpenLogin()
+            ClickRegistration(f)
+            Enter(f, email, "Passw0rd!", f.BtnOkRegistration)
+            Assert.Contains($"Регистрация прошла успешно. На E-mail: {email} отправлено письмо", Answer(DialogResult.OK))
+            Dim link = Regex.Match(MailTo(email), "http://\S+/Confirm\.aspx\?token=[0-9a-f-]{36}").Value
+            Assert.NotEmpty(link)
+            Enter(f, email, "Passw0rd!", f.btnLogin)
+            Assert.Contains("не подтвердил E-mail", Answer(DialogResult.No))
+            Assert.True(Open(link))
+            ' Подтверждён: дальше вход упирается только в ПЦН, который назначает администрирование станции.
+            Enter(f, email, "Passw0rd!", f.btnLogin)
+            Assert.Equal("Для этого пользователя не создан ПЦН!", Answer(DialogResult.OK))
+            Exec("UPDATE tbl_USER_SH SET PCN = 1 WHERE EMAIL = @p0", email)
+            Enter(f, email, "Passw0rd!", f.btnLogin)
+            AssertLoggedIn(f, 1)
+        Finally
+            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Register_ExistingEmail_IsRefusedWithoutMail()
+        Try
+            Dim f = OpenLogin()
+            ClickRegistration(f)
+            Enter(f, "user@zenlaria.local", "Passw0rd!", f.BtnOkRegistration)
+            Assert.Equal("Пользователь с таким E-mail существует!", Answer(DialogResult.OK))
+            Assert.Contains("ошибка регистрации", Answer(DialogResult.OK))
+            Assert.DoesNotContain(Mails().Except(Before), Function(m) m.Contains("_user@zenlaria.local"))
+        Finally
+            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = 'user@zenlaria.local' AND PWD = 'Passw0rd!'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub UnconfirmedLogin_Resend_MailsTheUsersLink()
+        Dim f = OpenLogin()
+        Enter(f, "new@zenlaria.local", "secret", f.btnLogin)
+        Assert.Contains("Отправить письмо повторно?", Answer(DialogResult.Yes))
+        Assert.Contains("отправлено повторно", Answer(DialogResult.OK))
+        Assert.Contains("/Confirm.aspx?token=8d4e6a20-1f3b-4c59-a7e2-5b9c0d1e2f33", MailTo("new@zenlaria.local"))
+    End Sub
+
+    <Fact>
+    Public Sub ForgotPassword_AfterMailedLink_NewPasswordLogsIn()
+        Dim email = $"fp{Date.Now.Ticks}@zenlaria.local"
+        Dim token = Guid.NewGuid().ToString()
+        Exec("INSERT INTO tbl_USER_SH (EMAIL, PWD, TOKEN, ENA, PCN) VALUES (@p0, 'secret', @p1, 1, 1)", email, token)
+        Try
+            Dim f = OpenLogin()
+            OnUi(Sub()
+                     f.TextBoxEmail.Text = email
+                     f.btnForget.PerformClick()
+                 End Sub)
+            Assert.Contains("отправлено письмо для восстановления пароля", Answer(DialogResult.OK))
+            Assert.True(OnUi(Function() f.PanelRegistration.Visible))
+            Assert.True(Open(Regex.Match(MailTo(email), "http://\S+/ForgetPassword\.aspx\?token=" & token).Value))
+            Enter(f, email, "N3w-Passw0rd", f.BtnOkRegistration)
+            Assert.Equal("Ваш пароль был изменен успешно!", Answer(DialogResult.OK))
+            Enter(f, email, "secret", f.btnLogin)
+            Assert.Equal("Неправильный E-mail или пароль!", Answer(DialogResult.OK))
+            Enter(f, email, "N3w-Passw0rd", f.btnLogin)
+            AssertLoggedIn(f, 1)
+        Finally
+            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DraroVexCheck_ListeningPortReachable_ClosedNot()
+        Dim listener As New TcpListener(IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
+        Post(Sub() CType(Main, frmMain).MenuItem_DraroVexConfig.PerformClick())
+        Dim f = WaitFor(Of frmConfigDraroVex)()
+        Try
+            Assert.True(WaitUntil(Function() OnUi(Function() f.txb_IP1.Text <> "")), "Параметры ПЦН не загрузились")
+            OnUi(Sub()
+                     f.txb_IP1.Text = "127.0.0.1"
+                     f.txb_Port1.Text = port.ToString()
+                     f.btnTestIP1.PerformClick()
+                 End Sub)
+            Assert.Contains("сервер доступен", Answer(DialogResult.OK))
+            listener.Stop()
+            OnUi(Sub() f.btnTestIP1.PerformClick())
+            Assert.Contains("Сервер недоступен", Answer(DialogResult.OK))
+        Finally
+            listener.Stop()
+            OnUi(Sub() f.btnClose.PerformClick())
+        End Try
+    End Sub
+End Class
