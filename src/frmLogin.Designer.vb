@@ -247,7 +247,7 @@ Partial Class frmLogin
         '
         Me.LinkLabelRegistration.ActiveLinkColor = System.Drawing.Color.Gray
         Me.LinkLabelRegistration.AutoSize = True
-        Me.LinkLabelRegistration.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.LinkLabelRegistration.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.LinkLabelRegistration.Font = New System.Drawing.Font("Segoe UI", 12.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
         Me.LinkLabelRegistration.LinkBehavior = System.Windows.Forms.LinkBehavior.HoverUnderline
         Me.LinkLabelRegistration.LinkColor = System.Drawing.Color.FromArgb(CType(CType(41, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(185, Byte), Integer))

@@ -17,9 +17,8 @@ Public Class WebTests
     Private Login As frmLogin
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Login IsNot Nothing Then OnUi(Sub() Login.Close())
+        If Login IsNot Nothing Then OnUi(Sub() If Not Login.IsDisposed Then Login.Close())
         ZenlaRia.My.MySettings.Default.UserLogin = SavedLogin
-        ZenlaRia.My.MySettings.Default.Save()
     End Sub
 
     Private Shared Function Mails() As String()
@@ -68,9 +67,16 @@ Public Class WebTests
              End Sub)
     End Sub
 
+    ' Щелчок мышью посередине ссылки «Создать аккаунт» (ссылка ловит щелчок только там, где нарисован её текст).
     Private Shared Sub ClickRegistration(f As frmLogin)
-        OnUi(Sub() GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.Instance Or BindingFlags.NonPublic).
-                 Invoke(f.LinkLabelRegistration, {New LinkLabelLinkClickedEventArgs(f.LinkLabelRegistration.Links(0))}))
+        OnUi(Sub()
+                 Dim l = f.LinkLabelRegistration
+                 Dim e As New MouseEventArgs(MouseButtons.Left, 1, l.Width \ 2, l.Height \ 2, 0)
+                 For Each name In {"OnMouseDown", "OnMouseUp"}
+                     GetType(LinkLabel).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(l, {e})
+                 Next
+             End Sub)
+        Assert.True(OnUi(Function() f.PanelRegistration.Visible), "Панель регистрации не открылась")
     End Sub
 
     Private Shared Sub AssertLoggedIn(f As frmLogin, pcn As Integer)
