@@ -140,7 +140,7 @@ Partial Public Class frmMain
                 CloseSplashScreen()
 
             Else
-                MessageBox.Show($"Выбранный Модуль # {MODULNUM}  OFFLINE!")
+                MessageBox.Show($"Выбранный Модуль # {DataGridView_Moduls.Item("MODULNUM", DataGridView_Moduls.CurrentRow.Index).Value}  OFFLINE!")
                 CloseSplashScreen()
             End If
         Else

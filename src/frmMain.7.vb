@@ -82,9 +82,11 @@ Partial Public Class frmMain
                 ' Удаляем строку из DataGridView
                 Dim Index = DataGridView_Moduls.CurrentRow.Index
 
-                ' Guards against the grid having fewer rows by the time the delete finishes.
+                ' Guards against the grid having fewer rows by the time the delete finishes. The
+                ' bound row itself is deleted: on a sorted grid Mono's Rows.RemoveAt removes the row
+                ' at that index of the unsorted list, which is another module.
                 If Index >= 0 AndAlso Index < DataGridView_Moduls.Rows.Count Then
-                    DataGridView_Moduls.Rows.RemoveAt(Index)
+                    CType(DataGridView_Moduls.Rows(Index).DataBoundItem, DataRowView).Delete()
                 End If
 
                 MessageBox.Show($"Модуль {modul_num} успешно удалён.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Information)
