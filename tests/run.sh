@@ -14,6 +14,10 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+# The program's user settings (My.Settings) start fresh in this run's own folder: the user.config
+# under the shared HOME is written by every run at once and gets truncated.
+export XDG_DATA_HOME="${ZR_RUN:-/tmp/zenlaria-run}/settings"
+rm -rf "$XDG_DATA_HOME"
 out=$(mktemp)
 cd tests/bin/Release/net48
 status=0
