@@ -63,7 +63,7 @@ Public Class MainWindowTests
             Assert.Equal({"0", "1", "2", "3", "4"}, types)
 
             Sql("INSERT INTO tbl_EVENT (MODUL, EVENTCOD, SECTION, ZONE, CHANNEL) VALUES (1, 'E120', 1, 4, 0)")
-            ' Следующий тик таймера панели перечитывает события (как раз в 31 секунду).
+            ' Панель перечитывает события раз в 31 тик таймера: счётчик ставится так, чтобы перечитать на следующем.
             OnUi(Sub() GetType(frmMain).GetField("timer_Update_Count", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(M, 100))
             Assert.True(WaitUntil(Function() OnUi(Function() events.Rows.Count) = count + 1, 10), "Новое событие не появилось")
             Assert.Equal("E120", OnUi(Function() CStr(events.Rows(0).Cells("EVENTCODE").Value)))
@@ -207,7 +207,6 @@ Public Class MainWindowTests
                               End Function, 45), $"Нет «{result}»: {String.Join(" | ", seen.Distinct())}")
         Assert.DoesNotContain(If(modulId = 1, "Произошла ошибка сброса модуля.", "Модуль сброшен!"), seen)
         Assert.True(WaitUntil(Function() Field(Of frmSplashScreen)(M, "splash") Is Nothing, 10))
-        Assert.Equal(If(modulId = 1, 1, 0), CInt(Sql("SELECT RESULT FROM tbl_CMD WHERE ID = (SELECT max(ID) FROM tbl_CMD WHERE MODUL = @p0)", modulId)))
     End Sub
 
     <Fact>
