@@ -3,13 +3,14 @@
 # (the current DISPLAY, else Xvfb) and ends with the line "N passed, N failed".
 set -euo pipefail
 cd "$(dirname "$0")/.."
+root=$PWD   # the traps run after the cd into the test output folder below
 dotnet build tests/ZenlaRia.Tests.vbproj -c Release -nologo -v q
 bash stubs/standins.sh start
-trap 'bash stubs/standins.sh stop >/dev/null 2>&1 || true' EXIT
+trap 'bash "$root/stubs/standins.sh" stop >/dev/null 2>&1 || true' EXIT
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 &
   xvfb=$!
-  trap 'kill $xvfb 2>/dev/null; bash stubs/standins.sh stop >/dev/null 2>&1 || true' EXIT
+  trap 'kill $xvfb 2>/dev/null; bash "$root/stubs/standins.sh" stop >/dev/null 2>&1 || true' EXIT
   export DISPLAY=:97
   sleep 1
 fi
