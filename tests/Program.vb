@@ -9,9 +9,10 @@ Public Class ProgramFixture
     ' Окна, открытые к моменту появления окна входа, и было ли окно входа модальным.
     Public ReadOnly StartForms As New List(Of Form)
     Public ReadOnly LoginWasModal As Boolean
+    Private ReadOnly t As Thread
 
     Public Sub New()
-        Dim t As New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
+        t = New Thread(Sub() Call New ZenlaRia.My.MyApplication().Run(New String() {}))
         t.SetApartmentState(ApartmentState.STA)
         t.IsBackground = True
         t.Start()
@@ -30,6 +31,7 @@ Public Class ProgramFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Ui.Post(Sub() Application.Exit())
+        t.Join(30000) ' программа закрывается до того, как раннер выгрузит домен тестов
     End Sub
 End Class
 
