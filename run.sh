@@ -12,5 +12,6 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
   sleep 1
 fi
+export FONTCONFIG_FILE="$root/fonts.conf"
 cd src/bin/Release/net48
 MONO_IOMAP=all mono ZenlaRia.exe "$@"

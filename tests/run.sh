@@ -19,6 +19,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 # under the shared HOME is written by every run at once and gets truncated.
 export XDG_DATA_HOME="${ZR_RUN:-/tmp/zenlaria-run}/settings"
 rm -rf "$XDG_DATA_HOME"
+export FONTCONFIG_FILE="$root/fonts.conf"
 out=$(mktemp)
 cd tests/bin/Release/net48
 status=0
