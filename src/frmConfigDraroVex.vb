@@ -26,14 +26,14 @@ Public Class frmConfigDraroVex
     ''' Backspace (Chr(8)) is let through. Pasted text skips this filter, so ValidateIPAddress still
     ''' has to check the format.
     ''' </summary>
-    Private Sub IPTextBox_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub IPTextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txb_IP1.KeyPress, txb_IP2.KeyPress
         ' Разрешаем только цифры и точку
         If Not ("0123456789." & Chr(8)).Contains(e.KeyChar) Then
             e.Handled = True
         End If
     End Sub
 
-    Private Sub ValidateIPAddress(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub ValidateIPAddress(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txb_IP1.Validating, txb_IP2.Validating
         Dim textbox As TextBox = DirectCast(sender, TextBox)
         Dim ip As String = textbox.Text.Trim()
         If textbox.Text.Trim().Length <> 0 Then
@@ -64,13 +64,13 @@ Public Class frmConfigDraroVex
         End If
     End Sub
     ' Методы для проверки введенных портов
-    Private Sub PortTextBox_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub PortTextBox_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txb_Port1.KeyPress, txb_Port2.KeyPress
         ' Разрешаем только цифры
         If Not Char.IsDigit(e.KeyChar) AndAlso e.KeyChar <> ChrW(Keys.Back) Then
             e.Handled = True
         End If
     End Sub
-    Private Sub ValidatePortInput(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub ValidatePortInput(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txb_Port1.Validating, txb_Port2.Validating
 
         Dim textbox As TextBox = DirectCast(sender, TextBox)
 
@@ -407,30 +407,6 @@ Public Class frmConfigDraroVex
         btnTestIP2.Enabled = New ConnectionString().Permission
         ' The log refresh runs only while forwarding is on.
         Timer_Update_Log.Enabled = CheckBox_EnableDraroVex.Checked
-        '// ************************** Контроль правильности ввода IP и порта ***************
-
-        ' Присоединяем обработчик события KeyPress к текстовому полю для IP-адреса
-        AddHandler txb_IP1.KeyPress, AddressOf IPTextBox_KeyPress
-
-        ' Присоединяем обработчик события Validating к текстовому полю для IP-адреса
-        AddHandler txb_IP1.Validating, AddressOf ValidateIPAddress
-        ' Присоединяем обработчик события KeyPress к текстовому полю для IP-адреса
-        AddHandler txb_IP2.KeyPress, AddressOf IPTextBox_KeyPress
-
-        ' Присоединяем обработчик события Validating к текстовому полю для IP-адреса
-        AddHandler txb_IP2.Validating, AddressOf ValidateIPAddress
-
-        ' Присоединяем обработчик события KeyPress к текстовому полю для порта
-        AddHandler txb_Port1.KeyPress, AddressOf PortTextBox_KeyPress
-
-        ' Присоединяем обработчик события Validating к текстовому полю для порта
-        AddHandler txb_Port1.Validating, AddressOf ValidatePortInput
-
-        ' Присоединяем обработчик события KeyPress к текстовому полю для порта
-        AddHandler txb_Port2.KeyPress, AddressOf PortTextBox_KeyPress
-
-        ' Присоединяем обработчик события Validating к текстовому полю для порта
-        AddHandler txb_Port2.Validating, AddressOf ValidatePortInput
     End Sub
 
 
