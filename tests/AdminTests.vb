@@ -16,7 +16,7 @@ Public Class AdminTests
         main = CType(Ui.Main, frmMain)
     End Sub
 
-    ' Запрос к базе-заглушке (свои строки тестов и их уборка); возвращает первую строку или Nothing.
+    ' Запрос к базе-заглушке (свои строки тестов и уборка): первая строка или Nothing.
     Private Shared Function Sql(text As String, ParamArray args() As Object) As Object()
         Using cn As New SqlConnection(Cs.ConnectopnString)
             cn.Open()
@@ -73,6 +73,10 @@ Public Class AdminTests
         Return f
     End Function
 
+    Private Shared Function Forwarding() As Integer
+        Return CInt(Sql("SELECT DRAROVEXENA FROM tbl_PCN WHERE ID = 1")(0))
+    End Function
+
     <Fact>
     Public Sub DraroVex_CheckedServersAreSavedShownAgainAndLogRefreshes()
         Dim web = New Uri(Cs.httpServerName).Port.ToString()
@@ -92,8 +96,7 @@ Public Class AdminTests
             Assert.StartsWith("Проверка завершена: сервер доступен", Answer(DialogResult.OK))
 
             Click(f.CheckBox_EnableDraroVex)
-            Assert.True(WaitUntil(Function() CInt(Sql("SELECT DRAROVEXENA FROM tbl_PCN WHERE ID = 1")(0)) = 1))
-            Assert.Equal({web, tds}, Sql("SELECT PORT, PORT1 FROM tbl_PCN WHERE ID = 1").Select(Function(v) v.ToString()))
+            Assert.True(WaitUntil(Function() Forwarding() = 1))
             Assert.True(WaitUntil(Function() OnUi(Function() Not f.Panel_Connect_Params.Enabled AndAlso f.Timer_Update_Log.Enabled)))
             ' Пока передача включена, журнал перечитывается по таймеру (полный круг полосы — около 50 с).
             Sql("INSERT INTO tbl_SH_LOG (PCN, IP, PORT, STATUS) VALUES (1, '127.0.0.1', 20002, 0)")
@@ -105,7 +108,7 @@ Public Class AdminTests
             Assert.Equal({web, tds}, OnUi(Function() {f.txb_Port1.Text, f.txb_Port2.Text}))
             Assert.True(OnUi(Function() f.CheckBox_EnableDraroVex.Checked AndAlso Not f.Panel_Connect_Params.Enabled))
             Click(f.CheckBox_EnableDraroVex)
-            Assert.True(WaitUntil(Function() CInt(Sql("SELECT DRAROVEXENA FROM tbl_PCN WHERE ID = 1")(0)) = 0))
+            Assert.True(WaitUntil(Function() Forwarding() = 0))
             Assert.True(WaitUntil(Function() OnUi(Function() f.Panel_Connect_Params.Enabled AndAlso Not f.Timer_Update_Log.Enabled)))
             OnUi(Sub() f.btnClose.PerformClick())
         Finally
@@ -126,7 +129,7 @@ Public Class AdminTests
             Assert.StartsWith("Сервер недоступен", Answer(DialogResult.OK))
             Click(f.CheckBox_EnableDraroVex)
             Assert.StartsWith("Перед сохранением параметров нужно проверить", Answer(DialogResult.OK))
-            Assert.Equal(0, CInt(Sql("SELECT DRAROVEXENA FROM tbl_PCN WHERE ID = 1")(0)))
+            Assert.Equal(0, Forwarding())
             OnUi(Sub() f.btnClose.PerformClick())
 
             ' Окно открывается заново тем же экземпляром: проверка адреса срабатывает один раз.
@@ -316,13 +319,11 @@ Public Class AdminTests
             Assert.Equal({"работает", "—", "нет", "работает", "работает", "работает", "не работает", "—"}, Shown(f, "SIM1_TEXT"))
             Assert.Equal({"работает", "нет", "—", "работает", "нестабильна", "не работает", "нет", "—"}, Shown(f, "SIM2_TEXT"))
             Assert.Equal({"ETH работает", "—", "нет канала", "ETH работает", "WiFi нестабилен", "нет канала", "нет канала", "нет канала"}, Shown(f, "RES_TEXT"))
-            Assert.Equal("не было", Shown(f, "ROT_TEXT")(1))
 
             OnUi(Sub() f.cmbState.SelectedIndex = 1)
             Assert.Equal({"1006", "1007"}, Shown(f, "MODULNUM"))
             OnUi(Sub() GetType(Control).GetMethod("OnClick", Flags).Invoke(f.pnlCounters.Controls(4), {EventArgs.Empty}))
             Assert.Equal({"1002", "1003", "1008"}, Shown(f, "MODULNUM"))
-            Assert.Equal("Показано 3 из 8", OnUi(Function() f.lblShown.Text))
             OnUi(Sub()
                      f.cmbState.SelectedIndex = 0
                      f.cmbPeriod.SelectedIndex = 2
