@@ -1,6 +1,6 @@
 -- Stand-in for the ZenlaRia station database (SQL Server): seed data, PostgreSQL 15 version.
 -- Small data set written from the client's calls; times are relative to localtimestamp so the
--- data looks fresh on any day. Loaded after schema.sql. Fixed ids (design.md): PCN 1, ORG 1,
+-- data looks fresh on any day. Loaded after schema.sql. Fixed ids: PCN 1, ORG 1,
 -- modules 1 (online, ADT 1), 2 (online, ADT 2), 3 (offline, ADT 1); 4..8 show the SIM-rotation states.
 
 INSERT INTO tbl_PCN (ID, NAME, DEF, DIR, PHONE, FAX, ADDRESS, DRAROVEXENA, IP, PORT, IP1, PORT1) VALUES
