@@ -52,8 +52,9 @@ Partial Public Class frmConfigurator
 
     ' Показать сплэш-скрин в отдельном потоке
     Private Sub ShowSplashScreenAsync(message As String)
-        ' ShowDialog blocks until the splash closes, so it runs on a pool thread and the caller
-        ' carries on with its work.
+        ' Application.Run blocks until the splash closes, so it runs on a pool thread and the caller
+        ' carries on with its work. The loop is not modal: a modal one disables the configurator
+        ' under Mono, and its controls then read Enabled = False while the save reads them.
         Task.Run(Sub() ShowSplashScreenInternal(message))
     End Sub
 
@@ -62,7 +63,7 @@ Partial Public Class frmConfigurator
         splash = New frmSplashScreen()
         splash.SetCaption(message) ' Используем переданное сообщение
         splash.StartPosition = FormStartPosition.CenterScreen
-        splash.ShowDialog(Me) ' Показываем форму
+        Application.Run(splash) ' Показываем форму
     End Sub
 
     ' Потокобезопасный метод для закрытия сплэш-скрина

@@ -258,7 +258,7 @@ Public Class TdsSession
 
         w.Write(CByte(&H81)) : w.Write(CUShort(n))
         For i = 0 To n - 1
-            w.Write(0) : w.Write(CUShort(1)) ' user type, flags: nullable
+            w.Write(0) : w.Write(CUShort(9)) ' user type, flags: nullable, updatability unknown (not read-only)
             Select Case kinds(i)
                 Case "i2" : w.Write(New Byte() {&H26, 2})
                 Case "i4" : w.Write(New Byte() {&H26, 4})
