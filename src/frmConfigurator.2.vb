@@ -50,12 +50,11 @@ Partial Public Class frmConfigurator
 
     End Sub
 
-    ' Показать сплэш-скрин в отдельном потоке
+    ' Показать сплэш-скрин (немодально, в потоке формы)
     Private Sub ShowSplashScreenAsync(message As String)
-        ' Application.Run blocks until the splash closes, so it runs on a pool thread and the caller
-        ' carries on with its work. The loop is not modal: a modal one disables the configurator
-        ' under Mono, and its controls then read Enabled = False while the save reads them.
-        Task.Run(Sub() ShowSplashScreenInternal(message))
+        ' Shown without a modal loop on the caller's thread: a modal ShowDialog on a pool thread
+        ' disables this form under Mono, and its controls then read Enabled = False during a save.
+        ShowSplashScreenInternal(message)
     End Sub
 
     ' Функция, которая показывает сплэш-скрин
@@ -63,7 +62,7 @@ Partial Public Class frmConfigurator
         splash = New frmSplashScreen()
         splash.SetCaption(message) ' Используем переданное сообщение
         splash.StartPosition = FormStartPosition.CenterScreen
-        Application.Run(splash) ' Показываем форму
+        splash.Show(Me) ' Показываем форму
     End Sub
 
     ' Потокобезопасный метод для закрытия сплэш-скрина
