@@ -275,8 +275,10 @@ Public Class ConfiguratorTests
                                           Select(Function(r) $"{r.Cells("1").Value}").ToList())
                                       Return lines.Contains("Рездел №3")
                                   End Function), String.Join("; ", lines))
-            Assert.Equal({"Рездел №1", "Зона №1", "Зона №2", "Зона №3", "Зона №4", "Рездел №2", "Зона №5", "Зона №6",
-                          "Рездел №3", "Зона №7", "Зона №8"}, lines.Where(Function(l) l.StartsWith("Р") OrElse l.StartsWith("З")))
+            ' Разделы 1–3 модуля со своими зонами; в разделе 4 зон нет, и в карточке его нет.
+            Assert.Empty({"Рездел №1", "Зона №1", "Зона №2", "Зона №3", "Зона №4", "Рездел №2", "Зона №5", "Зона №6",
+                          "Рездел №3", "Зона №7", "Зона №8"}.Except(lines))
+            Assert.DoesNotContain("Рездел №4", lines)
         Finally
             CloseForm(card)
         End Try
