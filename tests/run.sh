@@ -20,6 +20,8 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 export XDG_DATA_HOME="${ZR_RUN:-/tmp/zenlaria-run}/settings"
 rm -rf "$XDG_DATA_HOME"
 export FONTCONFIG_FILE="$root/fonts.conf"
+# Mono's file dialogs open on the desktop folder and stop on an error box where it is missing.
+mkdir -p "$HOME/Desktop"
 out=$(mktemp)
 cd tests/bin/Release/net48
 status=0
