@@ -150,8 +150,8 @@ Partial Public Class frmConfigurator
                 'Ставим пароль 
                 ATTRIBUTE_NAME = "PWD"
                 ' Without at least one enabled section the code is sent as -1, as it is for codes
-                ' shorter than four characters.
-                If counter > 0 Then
+                ' shorter than four characters. Paradox modules have no sections here.
+                If counter > 0 OrElse IsParadox(Me.ModulType) Then
                     If CUR_U_PWD.Length < 4 Then
                         ATTRIBUTE_VALUE = -1
                     ElseIf CUR_U_PWD.Length = 4 Then

@@ -52,8 +52,7 @@ Partial Public Class frmConfigurator
 
     ' Показать сплэш-скрин (немодально, в потоке формы)
     Private Sub ShowSplashScreenAsync(message As String)
-        ' Shown without a modal loop on the caller's thread: a modal ShowDialog on a pool thread
-        ' disables this form under Mono, and its controls then read Enabled = False during a save.
+        ' Shown modeless on the form's thread; the caller carries on with its work.
         ShowSplashScreenInternal(message)
     End Sub
 

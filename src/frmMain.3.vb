@@ -469,6 +469,7 @@ Partial Public Class frmMain
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadColumnOrder(DataGridView_Moduls)
+        LoadColumnOrder(DataGridView_Events)
 
         SetCheckedMenuItem(Menu_Filter, filter_param)
 

@@ -82,9 +82,7 @@ Partial Public Class frmMain
                 ' Удаляем строку из DataGridView
                 Dim Index = DataGridView_Moduls.CurrentRow.Index
 
-                ' Guards against the grid having fewer rows by the time the delete finishes. The
-                ' bound row itself is deleted: on a sorted grid Mono's Rows.RemoveAt removes the row
-                ' at that index of the unsorted list, which is another module.
+                ' Guards against the grid having fewer rows by the time the delete finishes.
                 If Index >= 0 AndAlso Index < DataGridView_Moduls.Rows.Count Then
                     CType(DataGridView_Moduls.Rows(Index).DataBoundItem, DataRowView).Delete()
                 End If

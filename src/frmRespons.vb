@@ -76,9 +76,8 @@ Public Class frmRespons
 
             ' Проверяем корректность индекса строки
             If rowindex >= 0 AndAlso rowindex < dataTable.Rows.Count Then
-                ' The grid row index is used directly as the DataTable row index.
                 Try
-                    dataTable.Rows.RemoveAt(rowindex)
+                    dataTable.Rows.Remove(CType(CType(sender, DataGridView).Rows(rowindex).DataBoundItem, DataRowView).Row)
                 Catch ex As Exception
                     MessageBox.Show("Индекс строки вне диапазона.", "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     LogMessage($"Проблема удалния из DataTable,  Индекс строки вне диапазона. {ex.Message}")

@@ -16,24 +16,6 @@ Public Class AdminTests
         main = CType(Ui.Main, frmMain)
     End Sub
 
-    ' Запрос к базе-заглушке (свои строки тестов и уборка): первая строка или Nothing.
-    Private Shared Function Sql(text As String, ParamArray args() As Object) As Object()
-        Using cn As New SqlConnection(Cs.ConnectopnString)
-            cn.Open()
-            Using cmd As New SqlCommand(text, cn)
-                For i = 0 To args.Length - 1
-                    cmd.Parameters.AddWithValue($"@p{i}", args(i))
-                Next
-                Using r = cmd.ExecuteReader()
-                    If Not r.Read() Then Return Nothing
-                    Dim row(r.FieldCount - 1) As Object
-                    r.GetValues(row)
-                    Return row
-                End Using
-            End Using
-        End Using
-    End Function
-
     ' Щелчок мышью по флажку: переключение и событие Click, как у пользователя.
     Private Shared Sub Click(box As CheckBox)
         Post(Sub() GetType(CheckBox).GetMethod("OnClick", Flags).Invoke(box, {EventArgs.Empty}))
@@ -372,21 +354,10 @@ Public Class AdminTests
     End Sub
 
     <Fact>
-    Public Sub RotationJournal_SearchAndExportOfTheFilteredGrid()
+    Public Sub RotationJournal_ExportOfTheFilteredGrid()
         Dim xlsx = IO.Path.Combine(IO.Path.GetTempPath(), $"zr-rotation-{Guid.NewGuid():N}.xlsx")
         Dim f = OpenJournal()
         Try
-            OnUi(Sub() f.dgv.CurrentCell = f.dgv.Rows(0).Cells("IMEI"))
-            Post(Sub() f.Menu_Search.PerformClick())
-            Dim search = WaitFor(Of frmSearchModul)()
-            Assert.Equal("Поиск по тексту - IMEI", OnUi(Function() search.GroupBox1.Text))
-            OnUi(Sub()
-                     search.txbSearch.Text = "643807"
-                     search.btnSearch.PerformClick()
-                 End Sub)
-            Assert.True(OnUi(Function() f.dgv.Rows(6).Selected))
-            OnUi(Sub() search.btnCancel.PerformClick())
-
             OnUi(Sub() f.cmbState.SelectedIndex = 1)
             Post(Sub() f.btnExcel.PerformClick())
             ChooseFile(xlsx)

@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports Microsoft.Data.SqlClient
 
 ' Конфигуратор модуля: чтение, запись зон и ключей, SIM, интерфейс пользователя, постановка и
 ' снятие раздела, карточка объекта после чтения. Модули из stubs: 1 — Paradox (ADT 1), 2 — с ключами
@@ -122,21 +121,11 @@ Public Class ConfiguratorTests
 
     <Theory>
     <InlineData(3, "Выбранный Модуль # 1003  OFFLINE!")>
-    <InlineData(5, "Модуль № 1005 сейчас занят службой ротации SIM.")>
+    <InlineData(4, "Модуль № 1004 сейчас занят службой ротации SIM.")>
     Public Sub ReadConfig_OfflineOrRotatingModul_DoesNotOpen(id As Integer, message As String)
-        Using con As New SqlConnection(New ZenlaRia.ConnectionString().ConnectopnString)
-            con.Open()
-            Dim cmd As New SqlCommand("INSERT INTO tbl_SIM_ROTATE_BUSY (MODUL, DT_START, DT_BEAT) VALUES (5, GETDATE(), GETDATE())", con)
-            If id = 5 Then cmd.ExecuteNonQuery()
-            Try
-                ModulMenu(id, MainWindow.Menu_ReadConfig)
-                Assert.StartsWith(message, Answer(DialogResult.OK))
-                Assert.DoesNotContain(OpenForms(), Function(x) TypeOf x Is frmConfigurator)
-            Finally
-                cmd.CommandText = "DELETE FROM tbl_SIM_ROTATE_BUSY WHERE MODUL = 5"
-                cmd.ExecuteNonQuery()
-            End Try
-        End Using
+        ModulMenu(id, MainWindow.Menu_ReadConfig)
+        Assert.StartsWith(message, Answer(DialogResult.OK))
+        Assert.DoesNotContain(OpenForms(), Function(x) TypeOf x Is frmConfigurator)
     End Sub
 
     <Fact>
@@ -182,6 +171,31 @@ Public Class ConfiguratorTests
             MenuClick(f.ContextMenuStripForKey, f.DataGridView_Users, f.ToolStripMenuItem_KeyDelet)
             Assert.True(WaitUntil(Function() Cell(f.DataGridView_Users, "PWD", 4) = ""))
             Save(f, 1, "Конфигурация пользователей успешно сохранена!")
+        Finally
+            CloseForm(f)
+        End Try
+    End Sub
+
+    ' Модуль Paradox: новый четырёхзначный код уходит кодом, прежние коды остаются.
+    <Fact>
+    Public Sub SaveUsers_ParadoxCode_ThenReopen_ShowsCodes()
+        Dim f = OpenConfigurator(1)
+        Dim type = Sub(code As String)
+                       OnUi(Sub()
+                                f.DataGridView_Users.CurrentCell = f.DataGridView_Users.Rows(3).Cells("PWD")
+                                f.DataGridView_Users.BeginEdit(True)
+                                f.DataGridView_Users.EditingControl.Text = code
+                                f.DataGridView_Users.EndEdit()
+                            End Sub)
+                       Save(f, 1, "Конфигурация пользователей успешно сохранена!")
+                   End Sub
+        Try
+            OnUi(Sub() f.TabControl.SelectedIndex = 1)
+            type("4321")
+            CloseForm(f)
+            f = OpenConfigurator(1)
+            Assert.Equal({"1234", "5678", "", "4321"}, Enumerable.Range(0, 4).Select(Function(r) OnUi(Function() CStr(f.DataGridView_Users.Rows(r).Cells("PWD").Value))))
+            type("")
         Finally
             CloseForm(f)
         End Try

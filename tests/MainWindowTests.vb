@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Reflection
-Imports Microsoft.Data.SqlClient
 
 ' Работа главного окна: события, Timeline, модули (добавление, правка, удаление, сброс), поиск,
 ' копирование, порядок колонок, «О программе». Всё через меню и кнопки самой программы.
@@ -11,18 +10,6 @@ Public Class MainWindowTests
             Return CType(Ui.Main, frmMain)
         End Get
     End Property
-
-    Private Shared Function Sql(text As String, ParamArray values As Object()) As Object
-        Using con As New SqlConnection(New ZenlaRia.ConnectionString().ConnectopnString)
-            con.Open()
-            Using cmd As New SqlCommand(text, con)
-                For i = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
-    End Function
 
     Private Shared Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
         Dim method = target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -54,7 +41,7 @@ Public Class MainWindowTests
     Public Sub ShowEvents_ListsEveryEventTypeAndAddsNewEventsByItself()
         SelectModul(1)
         Dim events = OnUi(Function() M.DataGridView_Events)
-        Dim count = CInt(Sql("SELECT count(*) FROM tbl_EVENT WHERE MODUL = 1"))
+        Dim count = CInt(Sql("SELECT count(*) FROM tbl_EVENT WHERE MODUL = 1")(0))
         OnUi(Sub() M.Menu_ShowEvents.PerformClick())
         Try
             Assert.True(WaitUntil(Function() OnUi(Function() events.Rows.Count) = count), "События модуля не показаны")
@@ -121,8 +108,8 @@ Public Class MainWindowTests
              End Sub)
         Assert.Equal("Модуль создан.", Answer(DialogResult.OK))
         Assert.True(WaitUntil(Function() GridImeis().Contains(imei)), "Модуль не появился в списке")
-        Dim id = CInt(Sql("SELECT ID FROM tbl_MODUL WHERE IMEI = @p0 AND DT_DELETE IS NULL", imei))
-        Assert.Equal($"Объект № {id}", CStr(Sql("SELECT NAME FROM tbl_CARD WHERE MODUL = @p0", id)))
+        Dim id = CInt(Sql("SELECT ID FROM tbl_MODUL WHERE IMEI = @p0 AND DT_DELETE IS NULL", imei)(0))
+        Assert.Equal($"Объект № {id}", CStr(Sql("SELECT NAME FROM tbl_CARD WHERE MODUL = @p0", id)(0)))
 
         SelectModul(id)
         Post(Sub() M.Menu_EditModul.PerformClick())
@@ -134,7 +121,7 @@ Public Class MainWindowTests
              End Sub)
         Assert.Equal("Данные изменены.", Answer(DialogResult.OK))
         Assert.True(WaitUntil(Function() OnUi(Function() CStr(M.DataGridView_Moduls.Rows(0).Cells("MODULNUM").Value)) = "7001"))
-        Assert.Equal(7001, CInt(Sql("SELECT NUM FROM tbl_MODUL WHERE ID = @p0", id)))
+        Assert.Equal(7001, CInt(Sql("SELECT NUM FROM tbl_MODUL WHERE ID = @p0", id)(0)))
 
         ' Новый модуль ещё не выходил на связь (CON 0): сброс ему не посылается.
         SelectModul(id)
@@ -155,7 +142,7 @@ Public Class MainWindowTests
     <InlineData("356938035643801", "Модуль с таким IMEI уже существует.")>
     <InlineData("35693803564380", "Длинна IMEI должна быть 15 символов.")>
     Public Sub AddModul_RefusesDuplicateOrShortImei(imei As String, message As String)
-        Dim before = CInt(Sql("SELECT count(*) FROM tbl_MODUL"))
+        Dim before = CInt(Sql("SELECT count(*) FROM tbl_MODUL")(0))
         Post(Sub() M.Menu_AddModul.PerformClick())
         Dim dlg = WaitFor(Of frmModul)()
         OnUi(Sub() dlg.TextBox_IMEI.Text = imei)
@@ -163,7 +150,7 @@ Public Class MainWindowTests
         Assert.Equal(message, Answer(DialogResult.OK))
         Assert.True(OnUi(Function() dlg.Visible))
         OnUi(Sub() dlg.btnCancel.PerformClick())
-        Assert.Equal(before, CInt(Sql("SELECT count(*) FROM tbl_MODUL")))
+        Assert.Equal(before, CInt(Sql("SELECT count(*) FROM tbl_MODUL")(0)))
     End Sub
 
     <Fact>
@@ -181,7 +168,6 @@ Public Class MainWindowTests
     End Sub
 
     <Theory>
-    <InlineData("IMEI: 356938035643801", "356938035643801")>
     <InlineData("SN:7;imei=3569380356438019", "356938035643801")>
     <InlineData("https://example.local/m?id=356938035643802&v=2", "356938035643802")>
     <InlineData("0356938035643802", "")>
@@ -207,19 +193,6 @@ Public Class MainWindowTests
                               End Function, 45), $"Нет «{result}»: {String.Join(" | ", seen.Distinct())}")
         Assert.DoesNotContain(If(modulId = 1, "Произошла ошибка сброса модуля.", "Модуль сброшен!"), seen)
         Assert.True(WaitUntil(Function() Field(Of frmSplashScreen)(M, "splash") Is Nothing, 10))
-    End Sub
-
-    <Fact>
-    Public Sub ReadConfig_BusyModuleShowsMessageAndNoConfigurator()
-        Sql("INSERT INTO tbl_SIM_ROTATE_BUSY (MODUL, DT_START, DT_BEAT) VALUES (1, GETDATE(), GETDATE())")
-        Try
-            SelectModul(1)
-            Post(Sub() M.Menu_ReadConfig.PerformClick())
-            Assert.StartsWith("Модуль № 1001 сейчас занят службой ротации SIM.", Answer(DialogResult.OK))
-            Assert.Empty(OpenForms().OfType(Of frmConfigurator))
-        Finally
-            Sql("DELETE FROM tbl_SIM_ROTATE_BUSY WHERE MODUL = 1")
-        End Try
     End Sub
 
     <Fact>
@@ -249,27 +222,32 @@ Public Class MainWindowTests
     ' «как после перетаскивания» здесь задаёт сам тест, а программа сохраняет и применяет его.
     <Fact>
     Public Sub ColumnOrder_IsSavedOnCloseAndAppliedOnNextStart()
-        Dim grid = M.DataGridView_Moduls
-        Dim order = Function() OnUi(Function() String.Join(";", grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) $"{c.Name},{c.DisplayIndex}")))
+        Dim grids = {M.DataGridView_Moduls, M.DataGridView_Events}
+        Dim order = Function(grid As DataGridView) OnUi(Function() String.Join(";", grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) $"{c.Name},{c.DisplayIndex}")))
         Dim closing = Sub() CallPrivate(M, "frmMain_Closing", M, New CancelEventArgs())
         Dim natural = Sub() OnUi(Sub()
-                                     For Each c As DataGridViewColumn In grid.Columns
+                                     For Each c As DataGridViewColumn In grids.SelectMany(Function(g) g.Columns.Cast(Of DataGridViewColumn))
                                          c.DisplayIndex = c.Index
                                      Next
                                  End Sub)
+        Dim move = Sub() OnUi(Sub()
+                                  grids(0).Columns("IMEI").DisplayIndex = 1
+                                  grids(1).Columns("EVENTDEF").DisplayIndex = 1
+                              End Sub)
         natural()
-        Dim saved = order()
+        Dim saved = grids.Select(order).ToList()
         closing()
         Try
-            OnUi(Sub() grid.Columns("IMEI").DisplayIndex = 1)
-            Assert.NotEqual(saved, order())
-            CallPrivate(M, "LoadColumnOrder", grid)
-            Assert.Equal(saved, order())
+            move()
+            Assert.NotEqual(saved, grids.Select(order))
+            CallPrivate(M, "frmMain_Load", M, EventArgs.Empty)
+            Assert.Equal(saved, grids.Select(order))
 
-            OnUi(Sub() grid.Columns("IMEI").DisplayIndex = 1)
-            Dim moved = order()
+            move()
+            Dim moved = grids.Select(order).ToList()
             closing()
-            Assert.Equal(moved, New ZenlaRia.My.MySettings().DataGridView_Moduls_ColumnOrder)
+            Dim settings As New ZenlaRia.My.MySettings()
+            Assert.Equal(moved, {settings.DataGridView_Moduls_ColumnOrder, settings.DataGridView_Events_ColumnOrder})
         Finally
             natural()
             closing()

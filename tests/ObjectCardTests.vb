@@ -176,7 +176,7 @@ Public Class ObjectCardTests
         OnUi(Sub() card.Close())
     End Sub
 
-    ' Справочник "Абоненты": поиск, добавление, правка, удаление.
+    ' Справочник "Абоненты": поиск, добавление, правка, удаление из списка, отсортированного по телефону.
     <Fact>
     Public Sub Respons_SearchAddEditDelete()
         Post(Sub() CType(Ui.Main, frmMain).MenuItem_Respon.PerformClick())
@@ -211,13 +211,15 @@ Public Class ObjectCardTests
         Assert.True(WaitUntil(Function() Rows(g, "FIO").Contains("Тестова Тина")))
         Assert.DoesNotContain("Тестов Тест Тестович", Rows(g, "FIO"))
 
+        OnUi(Sub() g.Sort(g.Columns("P_PHONE"), System.ComponentModel.ListSortDirection.Ascending))
+        Dim others = Rows(g, "FIO").Where(Function(n) n <> "Тестова Тина").ToList()
         Post(Sub()
                  g.CurrentCell = g.Rows(Rows(g, "FIO").IndexOf("Тестова Тина")).Cells("FIO")
                  dlg.ToolStripMenuItem_Delete.PerformClick()
              End Sub)
         Assert.Contains("Вы действительно хотите удалить запись?", Answer(DialogResult.Yes))
         Assert.Contains("Запись удалена.", Answer(DialogResult.OK))
-        Assert.DoesNotContain("Тестова Тина", Rows(g, "FIO"))
+        Assert.Equal(others, Rows(g, "FIO"))
         OnUi(Sub() dlg.btnCancel.PerformClick())
     End Sub
 

@@ -1,5 +1,6 @@
 Imports System.Reflection
 Imports System.Threading
+Imports Microsoft.Data.SqlClient
 
 ' Запускает программу так, как её запускает пользователь (My.MyApplication на своём STA-потоке),
 ' один раз на все тесты; тесты работают с её окнами.
@@ -96,6 +97,24 @@ Public Module Ui
         OnUi(Sub() box.DialogResult = answerResult)
         WaitUntil(Function() Not box.Visible, 10)
         Return text
+    End Function
+
+    ' Запрос к базе-заглушке (свои строки тестов и уборка): первая строка или Nothing.
+    Public Function Sql(text As String, ParamArray args() As Object) As Object()
+        Using cn As New SqlConnection(New ZenlaRia.ConnectionString().ConnectopnString)
+            cn.Open()
+            Using cmd As New SqlCommand(text, cn)
+                For i = 0 To args.Length - 1
+                    cmd.Parameters.AddWithValue($"@p{i}", args(i))
+                Next
+                Using r = cmd.ExecuteReader()
+                    If Not r.Read() Then Return Nothing
+                    Dim row(r.FieldCount - 1) As Object
+                    r.GetValues(row)
+                    Return row
+                End Using
+            End Using
+        End Using
     End Function
 
     ' Значение закрытого поля или свойства формы.

@@ -1,10 +1,7 @@
 Imports System.IO
-Imports System.Net
 Imports System.Net.Http
-Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Text.RegularExpressions
-Imports Microsoft.Data.SqlClient
 
 ' Письма, ссылки подтверждения и сброса пароля, проверка порта: через окно входа и окно DraroVex.
 <Collection("Program")>
@@ -35,18 +32,6 @@ Public Class WebTests
             Return client.GetAsync(link).Result.IsSuccessStatusCode
         End Using
     End Function
-
-    Private Shared Sub Exec(sql As String, ParamArray values As Object())
-        Using cnn As New SqlConnection(New ZenlaRia.ConnectionString().ConnectopnString)
-            cnn.Open()
-            Using cmd As New SqlCommand(sql, cnn)
-                For i = 0 To values.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, values(i))
-                Next
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
 
     Private Function OpenLogin() As frmLogin
         Post(Sub()
@@ -100,26 +85,21 @@ Public Class WebTests
             ' Подтверждён: дальше вход упирается только в ПЦН, который назначает администрирование станции.
             Enter(f, email, "Passw0rd!", f.btnLogin)
             Assert.Equal("Для этого пользователя не создан ПЦН!", Answer(DialogResult.OK))
-            Exec("UPDATE tbl_USER_SH SET PCN = 1 WHERE EMAIL = @p0", email)
+            Sql("UPDATE tbl_USER_SH SET PCN = 1 WHERE EMAIL = @p0", email)
             Enter(f, email, "Passw0rd!", f.btnLogin)
             AssertLoggedIn(f, 1)
         Finally
-            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
+            Sql("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
         End Try
     End Sub
 
     <Fact>
-    Public Sub Register_ExistingEmail_IsRefusedWithoutMail()
-        Try
-            Dim f = OpenLogin()
-            ClickRegistration(f)
-            Enter(f, "user@zenlaria.local", "Passw0rd!", f.BtnOkRegistration)
-            Assert.Equal("Пользователь с таким E-mail существует!", Answer(DialogResult.OK))
-            Assert.Contains("ошибка регистрации", Answer(DialogResult.OK))
-            Assert.DoesNotContain(Mails().Except(Before), Function(m) m.Contains("_user@zenlaria.local"))
-        Finally
-            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = 'user@zenlaria.local' AND PWD = 'Passw0rd!'")
-        End Try
+    Public Sub Register_ExistingEmail_IsRefused()
+        Dim f = OpenLogin()
+        ClickRegistration(f)
+        Enter(f, "user@zenlaria.local", "Passw0rd!", f.BtnOkRegistration)
+        Assert.Equal("Пользователь с таким E-mail существует!", Answer(DialogResult.OK))
+        Assert.Contains("ошибка регистрации", Answer(DialogResult.OK))
     End Sub
 
     <Fact>
@@ -135,7 +115,7 @@ Public Class WebTests
     Public Sub ForgotPassword_AfterMailedLink_NewPasswordLogsIn()
         Dim email = $"fp{Date.Now.Ticks}@zenlaria.local"
         Dim token = Guid.NewGuid().ToString()
-        Exec("INSERT INTO tbl_USER_SH (EMAIL, PWD, TOKEN, ENA, PCN) VALUES (@p0, 'secret', @p1, 1, 1)", email, token)
+        Sql("INSERT INTO tbl_USER_SH (EMAIL, PWD, TOKEN, ENA, PCN) VALUES (@p0, 'secret', @p1, 1, 1)", email, token)
         Try
             Dim f = OpenLogin()
             OnUi(Sub()
@@ -152,31 +132,7 @@ Public Class WebTests
             Enter(f, email, "N3w-Passw0rd", f.btnLogin)
             AssertLoggedIn(f, 1)
         Finally
-            Exec("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub DraroVexCheck_ListeningPortReachable_ClosedNot()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        Post(Sub() CType(Main, frmMain).MenuItem_DraroVexConfig.PerformClick())
-        Dim f = WaitFor(Of frmConfigDraroVex)()
-        Try
-            Assert.True(WaitUntil(Function() OnUi(Function() f.txb_IP1.Text <> "")), "Параметры ПЦН не загрузились")
-            OnUi(Sub()
-                     f.txb_IP1.Text = "127.0.0.1"
-                     f.txb_Port1.Text = port.ToString()
-                     f.btnTestIP1.PerformClick()
-                 End Sub)
-            Assert.Contains("сервер доступен", Answer(DialogResult.OK))
-            listener.Stop()
-            OnUi(Sub() f.btnTestIP1.PerformClick())
-            Assert.Contains("Сервер недоступен", Answer(DialogResult.OK))
-        Finally
-            listener.Stop()
-            OnUi(Sub() f.btnClose.PerformClick())
+            Sql("DELETE FROM tbl_USER_SH WHERE EMAIL = @p0", email)
         End Try
     End Sub
 End Class

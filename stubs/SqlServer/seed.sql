@@ -137,9 +137,9 @@ INSERT INTO tbl_SIM_ROTATE_CFG (PCN, ENABLED, PERIOD_DAYS, MODE, DT_CHANGE) VALU
 INSERT INTO tbl_SIM_ROTATE_LEASE (PCN, OWNER, DT_BEAT) VALUES
  (1, 'zr-rotate@srv-01', localtimestamp - interval '15 seconds');
 
--- module 4 is being rotated right now (the heartbeat goes stale a minute after loading)
+-- module 4 is being rotated right now (its heartbeat is dated a year ahead, so it stays fresh while the stand-ins run)
 INSERT INTO tbl_SIM_ROTATE_BUSY (MODUL, DT_START, DT_BEAT) VALUES
- (4, localtimestamp - interval '1 minute', localtimestamp);
+ (4, localtimestamp - interval '1 minute', localtimestamp + interval '1 year');
 
 -- journal: 1 start, 2 switched, 3 failed, 4 reserve, 5 reset, 6 not held, 7 aborted
 INSERT INTO tbl_SIM_ROTATE_LOG (MODUL, EVENT, SIM, STATE, DT, ATTEMPTS, HOLD_SEC, ATTACH_SEC, RECONNECTS) VALUES
