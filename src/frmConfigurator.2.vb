@@ -52,7 +52,6 @@ Partial Public Class frmConfigurator
 
     ' Показать сплэш-скрин (немодально, в потоке формы)
     Private Sub ShowSplashScreenAsync(message As String)
-        ' Shown modeless on the form's thread; the caller carries on with its work.
         ShowSplashScreenInternal(message)
     End Sub
 

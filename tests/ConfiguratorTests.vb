@@ -180,22 +180,17 @@ Public Class ConfiguratorTests
     <Fact>
     Public Sub SaveUsers_ParadoxCode_ThenReopen_ShowsCodes()
         Dim f = OpenConfigurator(1)
-        Dim type = Sub(code As String)
-                       OnUi(Sub()
-                                f.DataGridView_Users.CurrentCell = f.DataGridView_Users.Rows(3).Cells("PWD")
-                                f.DataGridView_Users.BeginEdit(True)
-                                f.DataGridView_Users.EditingControl.Text = code
-                                f.DataGridView_Users.EndEdit()
-                            End Sub)
-                       Save(f, 1, "Конфигурация пользователей успешно сохранена!")
-                   End Sub
+        Dim saveCode = Sub(code As String)
+                           OnUi(Sub() f.TabControl.SelectedIndex = 1)
+                           EditCell(f.DataGridView_Users, 3, "PWD", code)
+                           Save(f, 1, "Конфигурация пользователей успешно сохранена!")
+                       End Sub
         Try
-            OnUi(Sub() f.TabControl.SelectedIndex = 1)
-            type("4321")
+            saveCode("4321")
             CloseForm(f)
             f = OpenConfigurator(1)
             Assert.Equal({"1234", "5678", "", "4321"}, Enumerable.Range(0, 4).Select(Function(r) OnUi(Function() CStr(f.DataGridView_Users.Rows(r).Cells("PWD").Value))))
-            type("")
+            saveCode("")
         Finally
             CloseForm(f)
         End Try

@@ -31,16 +31,6 @@ Public Class ObjectCardTests
         Return OnUi(Function() grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(col).Value.ToString()).ToList())
     End Function
 
-    ' Правка ячейки так, как её заканчивает пользователь (Enter): текст в редакторе, затем EndEdit.
-    Private Shared Sub EditCell(grid As DataGridView, row As Integer, col As String, text As String)
-        OnUi(Sub()
-                 grid.CurrentCell = grid.Rows(row).Cells(col)
-                 Assert.True(grid.BeginEdit(True))
-                 grid.EditingControl.Text = text
-             End Sub)
-        Post(Sub() grid.EndEdit())
-    End Sub
-
     ' Дерево объекта: строка карточки, разделы и их зоны (зона 3 в обоих разделах); правка и возврат пустого значения.
     <Theory>
     <InlineData("Магазин «Продукты у дома»", "1", "Магазин «Продукты у дома»")>

@@ -117,6 +117,17 @@ Public Module Ui
         End Using
     End Function
 
+    ' Правка ячейки так, как её заканчивает пользователь (Enter): текст в редакторе, затем EndEdit.
+    ' Сетка с EditOnEnter уже в правке, как только ячейка стала текущей.
+    Public Sub EditCell(grid As DataGridView, row As Integer, col As String, text As String)
+        OnUi(Sub()
+                 grid.CurrentCell = grid.Rows(row).Cells(col)
+                 Assert.True(grid.IsCurrentCellInEditMode OrElse grid.BeginEdit(True))
+                 grid.EditingControl.Text = text
+             End Sub)
+        Post(Sub() grid.EndEdit())
+    End Sub
+
     ' Значение закрытого поля или свойства формы.
     Public Function Field(Of T)(target As Object, name As String) As T
         Dim f = target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
