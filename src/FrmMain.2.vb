@@ -162,9 +162,9 @@ Partial Public Class frmMain
 #Region "CONTROLS / BEHAVIOR"
 
     Private Sub ShowSplashScreenAsync(message As String)
-        ' The splash runs its own modal loop on a thread-pool thread, so the update and close
-        ' methods marshal through Invoke.
-        Task.Run(Sub() ShowSplashScreenInternal(message))
+        ' The splash is shown without a modal loop on the form's own thread, so it exists before
+        ' the caller goes on and a close always finds it.
+        ShowSplashScreenInternal(message)
     End Sub
 
     Private Sub ShowSplashScreenInternal(message As String)
@@ -172,7 +172,7 @@ Partial Public Class frmMain
         splash.SetCaption(message)
         splash.TopMost = True
         splash.StartPosition = FormStartPosition.CenterScreen
-        splash.ShowDialog(Me)
+        splash.Show(Me)
     End Sub
 
     Public Sub UpdateSplashCaption(splash As frmSplashScreen, caption As String)

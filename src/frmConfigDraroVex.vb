@@ -60,7 +60,10 @@ Public Class frmConfigDraroVex
             End If
             If textbox.Name = "txb_IP1" Then ValidIp1 = True
             If textbox.Name = "txb_IP2" Then ValidIp2 = True
-
+        Else
+            ' An empty IP box clears its flag but lets focus leave without a message.
+            If textbox.Name = "txb_IP1" Then ValidIp1 = False
+            If textbox.Name = "txb_IP2" Then ValidIp2 = False
         End If
     End Sub
     ' Методы для проверки введенных портов
@@ -94,6 +97,11 @@ Public Class frmConfigDraroVex
         End If
 
 
+    End Sub
+
+    ' A changed address or port has to be checked again before forwarding is turned on.
+    Private Sub ConnectParams_TextChanged(sender As Object, e As EventArgs) Handles txb_IP1.TextChanged, txb_Port1.TextChanged, txb_IP2.TextChanged, txb_Port2.TextChanged
+        If sender Is txb_IP1 OrElse sender Is txb_Port1 Then ValidConnect1 = False Else ValidConnect2 = False
     End Sub
 #End Region
 

@@ -200,7 +200,7 @@ Public Class frmLogin
         End If
         If IsEmailSendSuccess Then
             Updated = Await UpdateUserPassword(UserEmail, UserPassword)
-        Else
+        ElseIf CheckEmail = 0 Then
             Registered = Await RegisterUser(UserEmail, UserPassword)
         End If
         isCompleted = True
@@ -212,7 +212,7 @@ Public Class frmLogin
             Else
                 MessageBox.Show("Изменить пароль не удалось! Повторите позже.", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
-        Else
+        ElseIf CheckEmail = 0 Then
             If Registered Then
                 MessageBox.Show($"Регистрация прошла успешно. На E-mail: {UserEmail} отправлено письмо для подтверждения. " &
                  vbCrLf & "Не закрывайте окно программы.", "Успех",
@@ -487,6 +487,8 @@ Public Class frmLogin
                     MessageBox.Show("Произошла ошибка, повторите позже.", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
             End If
+        ElseIf CheckEmail < 0 Then
+            HandleEmailCheckResult(CheckEmail)
         Else
             MessageBox.Show("Пользователя с таким E-mail не существует!", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If

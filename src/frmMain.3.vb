@@ -356,7 +356,8 @@ Partial Public Class frmMain
         If grid.CurrentRow IsNot Nothing Then
 
 
-            Dim num_mod = grid.CurrentRow.Cells("MODULNUM").Value?.ToString()   ' Retrieve module number
+            ' CurrentRow is still the row being left while RowEnter runs.
+            Dim num_mod = grid.Rows(e.RowIndex).Cells("MODULNUM").Value?.ToString()   ' Retrieve module number
 
             ' Update the events panel based on the current row selection
             Panel_Evants_Show(False, num_mod)
@@ -372,7 +373,7 @@ Partial Public Class frmMain
         If grid.Rows.Count > 0 AndAlso grid.Columns.Count >= 0 Then
 
             Dim soc = grid.Rows(grid.CurrentRow.Index).Cells("CON").Value
-            If soc IsNot Nothing Then
+            If soc IsNot Nothing AndAlso Not IsDBNull(soc) Then
                 ' A null CON counts as disconnected.
                 Result = soc <> 0
             End If
@@ -585,8 +586,10 @@ Partial Public Class frmMain
             If hitTestInfo.RowIndex >= 0 Then
                 ' Select the cell that the user right-clicked on
                 grid.Rows(hitTestInfo.RowIndex).Selected = True
-                grid.Columns(hitTestInfo.ColumnIndex).Selected = True
-                grid.CurrentCell = grid.Rows(hitTestInfo.RowIndex).Cells(hitTestInfo.ColumnIndex)
+                ' A click on the row header (column -1) makes the row's first shown cell current.
+                Dim column As Integer = If(hitTestInfo.ColumnIndex >= 0, hitTestInfo.ColumnIndex, grid.FirstDisplayedScrollingColumnIndex)
+                grid.Columns(column).Selected = True
+                grid.CurrentCell = grid.Rows(hitTestInfo.RowIndex).Cells(column)
             End If
         End If
     End Sub

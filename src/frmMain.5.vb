@@ -26,7 +26,7 @@ Partial Public Class frmMain
                                                 ' then holds until loading ends or the flag stops it
                                                 ' early.
                                                 While Not isTaskComplete AndAlso progressValue < maxProgressValue
-                                                    ProgressBar_load_moduls.Value = progressValue
+                                                    Me.Invoke(Sub() ProgressBar_load_moduls.Value = progressValue)
                                                     progressValue += progressIncrement
                                                     Await Task.Delay(10) ' Небольшая задержка для обновления UI
                                                 End While

@@ -59,7 +59,7 @@ Partial Public Class frmMain
 
                 ' A positive result means the module confirmed the reset. -1 is a reported
                 ' failure. Any other value keeps the loop polling.
-                If LastID > 0 Then Exit While
+                If LastID > 0 Then Return True
                 If LastID = -1 Then Return False ' ошибка - Модуль не подтверждает смену состояния 
 
             End While

@@ -80,9 +80,10 @@ Partial Public Class frmMain
 
             If res = True Then
                 ' Удаляем строку из DataGridView
-                Dim Index = DataGridView_Moduls.CurrentRow.Index
+                Dim Index = If(DataGridView_Moduls.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(x) x.Cells("MODULID").Value.ToString = modul_id)?.Index, -1)
 
-                ' Guards against the grid having fewer rows by the time the delete finishes.
+                ' The row is found again by its module ID: the current row or the grid may have
+                ' changed while the delete ran.
                 If Index >= 0 AndAlso Index < DataGridView_Moduls.Rows.Count Then
                     CType(DataGridView_Moduls.Rows(Index).DataBoundItem, DataRowView).Delete()
                 End If

@@ -67,7 +67,6 @@ Public Class frmModul
             cmdTxt = "EXECUTE [dbo].[sp_EDIT_MODUL] @ID ,@IMEI, @NUM"
         End If
         Using con As New SqlConnection(ConString)
-            con.Open()
             Using cmd As New SqlCommand(cmdTxt, con)
 
                 cmd.Parameters.Add("@IMEI", SqlDbType.VarChar).Value = imei
@@ -81,6 +80,7 @@ Public Class frmModul
                 End If
 
                 Try
+                    con.Open()
                     cmd.ExecuteNonQuery()
                 Catch oex As SqlException
                     MessageBox.Show(oex.Message, "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -106,6 +106,8 @@ Public Class frmModul
     Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
         Dim editOk As Boolean
         Dim ms As String = TextBox_IMEI.Text
+        ' Enter applies without leaving the number box, so its blank or "0" is restored here too.
+        TextBox_ModulNum_Leave(sender, e)
 
         If ms.Length = 15 Then
             ' OrElse short-circuits: chek_imei runs only when the IMEI differs from the one the

@@ -121,6 +121,13 @@ Public Class AdminTests
             Assert.Equal("Части IP-адреса должны быть от 0 до 255.", Answer(DialogResult.OK))
             Assert.False(WaitUntil(Function() OpenForms().Any(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible), 2))
             OnUi(Sub() f.txb_IP1.Text = "127.0.0.1")
+            ' Очищенный адрес, прочитанный из базы, больше не считается заполненным.
+            OnUi(Sub()
+                     f.txb_IP2.Text = ""
+                     f.ValidateChildren()
+                 End Sub)
+            Click(f.CheckBox_EnableDraroVex)
+            Assert.StartsWith("Перед включением, нужно заполнить все поля!", Answer(DialogResult.OK))
             OnUi(Sub() f.btnClose.PerformClick())
         Finally
             CloseDialogs()

@@ -123,6 +123,19 @@ Public Class MainWindowTests
         Assert.True(WaitUntil(Function() OnUi(Function() CStr(M.DataGridView_Moduls.Rows(0).Cells("MODULNUM").Value)) = "7001"))
         Assert.Equal(7001, CInt(Sql("SELECT NUM FROM tbl_MODUL WHERE ID = @p0", id)(0)))
 
+        ' Пустой номер и Enter (кнопка по умолчанию) оставляют прежний номер; без связи с сервером — сообщение, окно открыто.
+        SelectModul(id)
+        Post(Sub() M.Menu_EditModul.PerformClick())
+        dlg = WaitFor(Of frmModul)()
+        OnUi(Sub()
+                 dlg.GetType().GetField("ConString", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(dlg, "Data Source=127.0.0.1,1;User ID=x;Password=x;Encrypt=False;Connect Timeout=3")
+                 dlg.TextBox_ModulNum.Text = ""
+             End Sub)
+        Post(Sub() dlg.AcceptButton.PerformClick())
+        Assert.NotEmpty(Answer(DialogResult.OK))
+        Assert.True(OnUi(Function() dlg.Visible AndAlso dlg.TextBox_ModulNum.Text = "7001"))
+        OnUi(Sub() dlg.btnCancel.PerformClick())
+
         ' Новый модуль ещё не выходил на связь (CON 0): сброс ему не посылается.
         SelectModul(id)
         Post(Sub() M.Menu_ResetModul.PerformClick())
@@ -216,6 +229,17 @@ Public Class MainWindowTests
         SelectModul(2, "IMEI")
         OnUi(Sub() M.Menu_Copy.PerformClick())
         Assert.Equal("356938035643802", OnUi(Function() Clipboard.GetText()))
+
+        ' Правый щелчок по заголовку строки (колонка -1) делает текущей эту строку.
+        SelectModul(1)
+        OnUi(Sub()
+                 Dim grid = M.DataGridView_Moduls
+                 Dim row = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("MODULID").Value) = 2)
+                 Dim box = grid.GetRowDisplayRectangle(row.Index, True)
+                 Dim e As New MouseEventArgs(MouseButtons.Right, 1, grid.RowHeadersWidth \ 2, box.Top + box.Height \ 2, 0)
+                 GetType(DataGridView).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {e})
+             End Sub)
+        Assert.Equal(2, OnUi(Function() CInt(M.DataGridView_Moduls.CurrentRow.Cells("MODULID").Value)))
     End Sub
 
     ' Mono не даёт перетаскивать колонки и переставляет их через DisplayIndex со сдвигом; порядок
