@@ -73,7 +73,15 @@ Public Class SimTimeline
         _ops = If(ops Is Nothing, New List(Of SimOperation),
                   ops.ToList())
         _serverNow = serverNow
-        ApplyRange()
+        ' A window set by zoom or drag survives the reload that follows ViewChanged; it is only
+        ' clamped to the new history.
+        If _days = Integer.MinValue Then
+            ClampWindow()
+            HideTip()
+            Invalidate()
+        Else
+            ApplyRange()
+        End If
     End Sub
 
     ''' <summary>
@@ -89,7 +97,7 @@ Public Class SimTimeline
         Set(value As Integer)
             _days = value
             ' Глубина в днях отменяет ручное часовое окно.
-            If value >= 0 Then _hours = 0
+            _hours = 0
             ApplyRange()
         End Set
     End Property
@@ -426,9 +434,10 @@ Public Class SimTimeline
         Public Function PreFilterMessage(ByRef m As Message) As Boolean _
             Implements IMessageFilter.PreFilterMessage
             ' The filter sees every message in the application, so anything other than a wheel
-            ' message, or a wheel message after the control is gone, passes through untouched.
+            ' message, or a wheel message after the control is gone or while it is hidden (e.g. on
+            ' another tab page), passes through untouched.
             If m.Msg <> WM_MOUSEWHEEL OrElse _owner.IsDisposed _
-                OrElse Not _owner.IsHandleCreated Then Return False
+                OrElse Not _owner.IsHandleCreated OrElse Not _owner.Visible Then Return False
             Dim p As Point = _owner.PointToClient(Windows.Forms.Cursor.Position)
             ' The cursor must be over this control, since the filter is not tied to the focused
             ' window; returning True below swallows the wheel so nothing else scrolls too.

@@ -16,6 +16,9 @@ Partial Public Class frmQrScanner
     Private captureTask As Task
 
     Private ReadOnly qrDetector As New QRCodeDetector()
+    ' Device index of each camera in the list: indices that fail to open are skipped, so the list
+    ' position need not match the device index.
+    Private ReadOnly cameraIndices As New List(Of Integer)
     Private decoded As Boolean = False
 
     ''' <summary>
@@ -63,6 +66,7 @@ Partial Public Class frmQrScanner
                 Using cap As New VideoCapture(i, VideoCaptureAPIs.DSHOW)
                     If cap.IsOpened() Then
                         cmbCameras.Items.Add($"Камера {i}")
+                        cameraIndices.Add(i)
                         found += 1
                     End If
                 End Using
@@ -78,7 +82,7 @@ Partial Public Class frmQrScanner
     End Sub
 
     Private Sub CmbCameras_SelectedIndexChanged(sender As Object, e As EventArgs)
-        StartCamera(cmbCameras.SelectedIndex)
+        StartCamera(If(cmbCameras.SelectedIndex < 0, -1, cameraIndices(cmbCameras.SelectedIndex)))
     End Sub
 
     Private Sub StartCamera(index As Integer)
@@ -188,16 +192,23 @@ Partial Public Class frmQrScanner
     End Sub
 
     Private Sub StopCamera()
+        Dim stopped As Boolean = True
         Try
             If cts IsNot Nothing Then cts.Cancel()
             ' Wait up to one second for the loop to stop before the capture is released. If it
-            ' takes longer, release goes ahead anyway.
-            If captureTask IsNot Nothing Then captureTask.Wait(1000)
+            ' takes longer, the capture is released when the loop ends, not while it still reads.
+            If captureTask IsNot Nothing Then stopped = captureTask.Wait(1000)
         Catch
         End Try
 
         Try
-            If _cap IsNot Nothing Then
+            If _cap IsNot Nothing AndAlso Not stopped Then
+                Dim cap = _cap
+                captureTask.ContinueWith(Sub(t)
+                                             cap.Release()
+                                             cap.Dispose()
+                                         End Sub)
+            ElseIf _cap IsNot Nothing Then
                 _cap.Release()
                 _cap.Dispose()
             End If

@@ -38,6 +38,8 @@ Public Class frmSimRotation
     ''' </summary>
     Private _timelineModul As Integer = -1
     Private ReadOnly _rangeButtons As New List(Of Button)
+    ' Обычный и жирный шрифт кнопок окна: создаются один раз, а не при каждой подсветке.
+    Private _rangeFonts As Font()
 
     ' Коды событий журнала ротации (колонка EVENT).
     Private Const EvStart As Integer = 1
@@ -461,6 +463,7 @@ Public Class frmSimRotation
 
     ' Кнопки выбора окна ленты: всё, час, сутки, 7 и 30 суток.
     Private Sub BuildRanges()
+        _rangeFonts = {New Font(flowRanges.Font, FontStyle.Regular), New Font(flowRanges.Font, FontStyle.Bold)}
         Dim ranges() As (Caption As String, Days As Integer) = {
             ("всё", 0),
             ("час", -1),
@@ -507,7 +510,7 @@ Public Class frmSimRotation
         For Each btn As Button In _rangeButtons
             Dim active As Boolean = CInt(btn.Tag) = days
             btn.BackColor = If(active, Color.FromArgb(230, 238, 246), Color.White)
-            btn.Font = New Font(btn.Font, If(active, FontStyle.Bold, FontStyle.Regular))
+            btn.Font = If(active, _rangeFonts(1), _rangeFonts(0))
         Next
     End Sub
 
@@ -684,11 +687,17 @@ Public Class frmSimRotation
         End Select
     End Sub
 
+    Private _boldFont As Font
+
     Private Sub Colourise(e As DataGridViewCellFormattingEventArgs, colour As Color, bold As Boolean)
         e.CellStyle.ForeColor = colour
         ' The selection colour is set too, so the state colour stays on the selected row.
         e.CellStyle.SelectionForeColor = colour
-        If bold Then e.CellStyle.Font = New Font(dgv.Font, FontStyle.Bold)
+        If bold Then
+            ' One bold font serves every formatting event, so none is created per cell.
+            If _boldFont Is Nothing Then _boldFont = New Font(dgv.Font, FontStyle.Bold)
+            e.CellStyle.Font = _boldFont
+        End If
     End Sub
 
 #End Region

@@ -333,6 +333,29 @@ Public Class AdminTests
         End Try
     End Sub
 
+    ' Лента прибора: окно, приближенное колёсиком, остаётся при повторной загрузке истории; глубина -1 после часового окна — вся история.
+    <Fact>
+    Public Sub RotationJournal_TimelineKeepsZoomedWindowOnReload()
+        Dim f = OpenJournal()
+        Dim window = Function() OnUi(Function() {Field(Of Date)(f.timeline, "_from"), Field(Of Date)(f.timeline, "_to")})
+        Dim range = Sub(text As String) OnUi(Sub() Field(Of List(Of Button))(f, "_rangeButtons").First(Function(b) b.Text = text).PerformClick())
+        Try
+            SelectModule(f, "1001")
+            range("сутки")
+            OnUi(Sub() f.timeline.ZoomAt(f.timeline.Width \ 2, 120))
+            Dim zoomed = window()
+            SelectModule(f, "1006")
+            SelectModule(f, "1001")
+            Assert.Equal(zoomed, window())
+
+            range("час")
+            OnUi(Sub() f.timeline.Days = -1)
+            Assert.Equal(Field(Of List(Of SimSession))(f.timeline, "_sessions")(0).Starts, window()(0))
+        Finally
+            CloseDialogs()
+        End Try
+    End Sub
+
     ' Состояние службы ротации по настройке ПЦН и отметке службы в таблице аренды (-1 — настройки нет).
     <Theory>
     <InlineData(-1, 10, "Ротация не настроена")>

@@ -20,11 +20,16 @@ Public Class frmMobileApp
 
             If openFileDialog.ShowDialog() = DialogResult.OK Then
                 Try
-                    ' Load the original image
-                    Dim originalImage As Image = Image.FromFile(openFileDialog.FileName)
+                    ' Load the original image; a copy is kept so the file is not held open
+                    Dim originalImage As Image
+                    Using fileImage As Image = Image.FromFile(openFileDialog.FileName)
+                        originalImage = New Bitmap(fileImage)
+                    End Using
 
                     ' Resize the image to fit the PictureBox
                     Dim resizedImage As Image = ResizeImageToPictureBox(originalImage, PictureBox_logo.Width, PictureBox_logo.Height)
+                    ' A scaled copy replaces the original, which is then no longer needed
+                    If resizedImage IsNot originalImage Then originalImage.Dispose()
 
                     ' Set the resized image to the PictureBox
                     PictureBox_logo.Image = resizedImage
@@ -245,6 +250,8 @@ Public Class frmMobileApp
             resizedImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
             imageBytes = ms.ToArray()
         End Using
+        ' A scaled copy made only for saving is released; the shown logo stays.
+        If resizedImage IsNot originalImage Then resizedImage.Dispose()
 
         Try
             Using connection As New SqlConnection(MobileAppConString)
