@@ -57,8 +57,12 @@ Partial Public Class frmEvent
             sb.Append(If(cell.Value IsNot Nothing, cell.Value.ToString(), ""))
         Next
 
-        ' Копируем данные в буфер обмена
-        Clipboard.SetText(sb.ToString())
+        ' Копируем данные в буфер обмена; пустую строку SetText не принимает, и пустые ячейки очищают буфер
+        If sb.Length > 0 Then
+            Clipboard.SetText(sb.ToString())
+        Else
+            Clipboard.Clear()
+        End If
     End Sub
 
     ''' <summary>
@@ -95,15 +99,20 @@ Partial Public Class frmEvent
                                                     End If
 
                                                     ' ProgressBar may only be changed on the UI thread.
-                                                    Me.Invoke(New Action(Sub()
-                                                                             If Not taskCompleted Then
-                                                                                 ProgressBar.Value += 1
-                                                                             Else
-                                                                                 ProgressBar.Value = Math.Min(100, ProgressBar.Value + [step])
-                                                                                 [step] = Math.Min(10, [step] + 2)
-                                                                                 speed = Math.Max(10, speed - 10)
-                                                                             End If
-                                                                         End Sub))
+                                                    Try
+                                                        Me.Invoke(New Action(Sub()
+                                                                                 If Not taskCompleted Then
+                                                                                     ProgressBar.Value += 1
+                                                                                 Else
+                                                                                     ProgressBar.Value = Math.Min(100, ProgressBar.Value + [step])
+                                                                                     [step] = Math.Min(10, [step] + 2)
+                                                                                     speed = Math.Max(10, speed - 10)
+                                                                                 End If
+                                                                             End Sub))
+                                                    Catch ex As InvalidOperationException
+                                                        ' The form closed between the check and the call; ObjectDisposedException is one too.
+                                                        Exit While
+                                                    End Try
                                                 End While
                                             End Sub)
 
@@ -120,8 +129,7 @@ Partial Public Class frmEvent
     End Function
 
     ''' <summary>
-    ''' Errors are logged, not thrown. The result is never Nothing; on failure it is empty or
-    ''' partly filled.
+    ''' Errors are logged, not thrown. On failure the result is Nothing.
     ''' </summary>
     Private Async Function LoadDataAsync(pcnid As Integer) As Task(Of DataTable)
         Dim DT As New DataTable()
@@ -139,10 +147,12 @@ Partial Public Class frmEvent
                     End Using
                 Catch ex As Exception
                     LogMessage($"Ошибка подключения:  {ex.Message}")
+                    DT = Nothing
                 End Try
             End Using
         Catch ex As Exception
             LogMessage($"Ошибка подключения:  {ex.Message}")
+            DT = Nothing
         End Try
         Return DT
     End Function

@@ -127,6 +127,7 @@ Partial Public Class frmObjectCard
                 "Если вы хотите предоставить доступ к мобильному приложению и раазблокировать клавиуатуру прибора, нужно включить интерфейс пользователя через конфигуратор.",
 "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Me.Close()
+            Return
         End If
         ' A value of zero or less means no card was found, so no responders are loaded.
         If resp <= 0 Then

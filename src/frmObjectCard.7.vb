@@ -6,7 +6,8 @@ Partial Public Class frmObjectCard
 
     Private Async Sub DataGridView_Resp_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_Resp.CellValueChanged
         Dim dgv As DataGridView = CType(sender, DataGridView)
-        If e.RowIndex >= 0 AndAlso TypeOf dgv.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
+        ' A value set while the grid is locked, such as the reset after a failed save, starts no save.
+        If e.RowIndex >= 0 AndAlso TypeOf dgv.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn AndAlso dgv.Enabled Then
             Dim col_name As String = dgv.Columns(e.ColumnIndex).Name
             ' Locks the grid so no other checkbox can change while the save runs.
             Me.DataGridView_Resp.Enabled = False
@@ -151,7 +152,12 @@ Partial Public Class frmObjectCard
             System.Threading.Thread.Sleep(100)
             If Not IsHandleCreated OrElse IsDisposed Then Exit Do
             Dim done As Boolean = stopFlag
-            Invoke(Sub() ProgressBar.Value = If(done, maxValue, Math.Min(maxValue - 1, ProgressBar.Value + stepValue)))
+            Try
+                Invoke(Sub() ProgressBar.Value = If(done, maxValue, Math.Min(maxValue - 1, ProgressBar.Value + stepValue)))
+            Catch ex As InvalidOperationException
+                ' The form closed between the check and the call; ObjectDisposedException is one too.
+                Exit Do
+            End Try
             If done Then Exit Do
         Loop
     End Sub

@@ -27,18 +27,23 @@ Partial Public Class frmObjectCard
                                             If Not IsHandleCreated OrElse IsDisposed Then Exit While
                                             ' isTaskCompleted is set on the UI thread after the
                                             ' Await, and it is read here on the UI thread too.
-                                            Invoke(Sub()
-                                                       If isTaskCompleted = False Then
-                                                           ProgressBar.Value += 1
-                                                       Else
-                                                           ' Плавное увеличение значения прогресса
-                                                           ProgressBar.Value = Math.Min(100, ProgressBar.Value + progressStep)
-                                                           ' After completion, steps grow 1, 3, 5, 7, 9, then
-                                                           ' 10, while the delay drops 100, 90, … 10 ms.
-                                                           progressStep = Math.Min(10, progressStep + 2) ' Увеличиваем шаг, чтобы ускорить заполнение ProgressBar
-                                                           sleepmstime = Math.Max(10, sleepmstime - 10) ' Уменьшаем задержку, чтобы ускорить выполнение
-                                                       End If
-                                                   End Sub)
+                                            Try
+                                                Invoke(Sub()
+                                                           If isTaskCompleted = False Then
+                                                               ProgressBar.Value += 1
+                                                           Else
+                                                               ' Плавное увеличение значения прогресса
+                                                               ProgressBar.Value = Math.Min(100, ProgressBar.Value + progressStep)
+                                                               ' After completion, steps grow 1, 3, 5, 7, 9, then
+                                                               ' 10, while the delay drops 100, 90, … 10 ms.
+                                                               progressStep = Math.Min(10, progressStep + 2) ' Увеличиваем шаг, чтобы ускорить заполнение ProgressBar
+                                                               sleepmstime = Math.Max(10, sleepmstime - 10) ' Уменьшаем задержку, чтобы ускорить выполнение
+                                                           End If
+                                                       End Sub)
+                                            Catch ex As InvalidOperationException
+                                                ' The form closed between the check and the call; ObjectDisposedException is one too.
+                                                Exit While
+                                            End Try
                                         End While
                                     End Sub)
 
@@ -114,8 +119,8 @@ Partial Public Class frmObjectCard
             MessageBox.Show($"Изменения сохранены!", "Информация", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Else
             MessageBox.Show($"Ошибка сохранения изменений!", "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            ' On failure the box is cleared, not returned to its previous state.
-            CheckBox_Mob_App_Alarm_Btn.Checked = False
+            ' On failure the box returns to its previous state, which the database still holds.
+            CheckBox_Mob_App_Alarm_Btn.Checked = Not CheckBox_Mob_App_Alarm_Btn.Checked
         End If
 
         CheckBox_Mob_App_Alarm_Btn.Enabled = True

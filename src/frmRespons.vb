@@ -295,6 +295,9 @@ Public Class frmRespons
                 If sqlEx.Number = 2601 Then
                     ' Выводим сообщение о дубликате
                     MessageBox.Show("Контактное лицо с таким номером уже было добавлено ранее.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Else
+                    LogMessage($"EXECUTE [dbo].[sp_ADD_CARD_RESP]: {ex.Message}")
+                    MessageBox.Show($"Ошибка: {ex.Message}", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
             Else
                 LogMessage($"EXECUTE [dbo].[sp_ADD_CARD_RESP]: {ex.Message}")
@@ -417,6 +420,7 @@ Public Class frmRespons
                             MessageBox.Show(Me, "Такой телефонный номер уже существует!", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         Else
                             LogMessage($"{sql}: {ex.Message}")
+                            MessageBox.Show(Me, $"{ex.Message}!", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End If
                         Return False
                     End Try
@@ -478,17 +482,22 @@ Public Class frmRespons
                                             ' Проверяем, что форма создана и не удалена
                                             If IsHandleCreated AndAlso Not IsDisposed Then
 
-                                                Me.Invoke(Sub()
-                                                              If Not isDataLoaded Then
-                                                                  ' Цикл, в котором текущее значение ProgressBar1 увеличивается
-                                                                  ' этот блок кода не выполнится, если isDataLoaded = true
-                                                                  ProgressBar1.Value += 1
-                                                              Else
-                                                                  ProgressBar1.Value = Math.Min(100, ProgressBar1.Value + multiplier)
-                                                                  multiplier = Math.Min(10, multiplier + 2)
-                                                                  incrementPeriod = Math.Max(10, incrementPeriod - 10)
-                                                              End If
-                                                          End Sub)
+                                                Try
+                                                    Me.Invoke(Sub()
+                                                                  If Not isDataLoaded Then
+                                                                      ' Цикл, в котором текущее значение ProgressBar1 увеличивается
+                                                                      ' этот блок кода не выполнится, если isDataLoaded = true
+                                                                      ProgressBar1.Value += 1
+                                                                  Else
+                                                                      ProgressBar1.Value = Math.Min(100, ProgressBar1.Value + multiplier)
+                                                                      multiplier = Math.Min(10, multiplier + 2)
+                                                                      incrementPeriod = Math.Max(10, incrementPeriod - 10)
+                                                                  End If
+                                                              End Sub)
+                                                Catch ex As InvalidOperationException
+                                                    ' Форма закрыта между проверкой и вызовом (ObjectDisposedException тоже сюда).
+                                                    Exit While
+                                                End Try
                                             Else
                                                 Exit While
                                             End If

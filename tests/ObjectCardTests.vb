@@ -229,6 +229,14 @@ Public Class ObjectCardTests
                  End Sub)
             Assert.Contains(pair(1), Answer(DialogResult.OK))
         Next
+        ' Прочая ошибка базы (ФИО длиннее 150 знаков) тоже показывается.
+        Post(Sub()
+                 dlg.ToolStripMenuItem_Add.PerformClick()
+                 dlg.txb_fio.Text = New String("Д"c, 151)
+                 dlg.txb_Phone.Text = "9990001123"
+                 dlg.btnApplay.PerformClick()
+             End Sub)
+        Assert.Contains("(150)", Answer(DialogResult.OK))
         Post(Sub()
                  g.CurrentCell = g.Rows(Rows(g, "FIO").IndexOf("Иванов Иван Иванович")).Cells("FIO")
                  dlg.ToolStripMenuItem_Delete.PerformClick()
@@ -262,5 +270,29 @@ Public Class ObjectCardTests
                           End Function)
         Assert.Equal("E154" & vbTab & "Протечка воды" & Environment.NewLine & codes(i + 1), copied)
         OnUi(Sub() dlg.Close())
+    End Sub
+
+    ' Список событий: одна пустая ячейка (шаблон без описания) копируется как пустой буфер обмена.
+    <Fact>
+    Public Sub Events_BlankCellCopiedAsEmpty()
+        Sql("INSERT INTO tbl_EVENT_TEMPLATE (PCN, ACOD, E_DISC, EVENTTYPEID) VALUES (1, 'E999', '', 0)")
+        Try
+            Post(Sub() CType(Ui.Main, frmMain).MenuItem_Evants.PerformClick())
+            Dim dlg = WaitFor(Of frmEvent)()
+            Dim g = Field(Of DataGridView)(dlg, "_DataGridView")
+            Assert.True(WaitUntil(Function() Rows(g, "ACOD").Contains("E999")))
+            Dim i = Rows(g, "ACOD").IndexOf("E999")
+            Dim copied = OnUi(Function()
+                                  Clipboard.SetText("E154")
+                                  g.ClearSelection()
+                                  g.Rows(i).Cells("E_DISC").Selected = True
+                                  Field(Of ToolStripMenuItem)(dlg, "_MenuItem_Copy").PerformClick()
+                                  Return Clipboard.GetText()
+                              End Function)
+            Assert.Equal("", copied)
+            OnUi(Sub() dlg.Close())
+        Finally
+            Sql("DELETE FROM tbl_EVENT_TEMPLATE WHERE ACOD = 'E999'")
+        End Try
     End Sub
 End Class
