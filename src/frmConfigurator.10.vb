@@ -164,13 +164,14 @@ Partial Public Class frmConfigurator
                             lb_brsh_inf.Text = MAJ_VER.ToString + "," + MIN_VER.ToString + "(" + NET_NUM.ToString + "," + BS_PTwSS1.ToString + ")"
                             lb_brsh_inf.Visible = True
                             lb_brsh.Visible = True
-                            Dim toolTip As New ToolTip With {
+                            ' Подсказка создаётся один раз на форму и освобождается вместе с ней.
+                            If brshToolTip Is Nothing Then brshToolTip = New ToolTip(components) With {
                         .AutoPopDelay = 5000,      ' Время отображения подсказки (мс)
                         .InitialDelay = 1000,      ' Задержка до появления подсказки (мс)
                         .ReshowDelay = 500,        ' Задержка при повторном появлении (мс)
                         .ShowAlways = True         ' Всегда показывать даже для неактивных окон
                     }
-                            toolTip.SetToolTip(lb_brsh_inf, "Версия БРШС -" + MAJ_VER.ToString + "," + MIN_VER.ToString + "(Номер сети -" + NET_NUM.ToString + ", Частотная литера -" + BS_PTwSS1.ToString + ")")
+                            brshToolTip.SetToolTip(lb_brsh_inf, "Версия БРШС -" + MAJ_VER.ToString + "," + MIN_VER.ToString + "(Номер сети -" + NET_NUM.ToString + ", Частотная литера -" + BS_PTwSS1.ToString + ")")
 
                         End If
                     End While

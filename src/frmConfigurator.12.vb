@@ -74,7 +74,7 @@ Partial Public Class frmConfigurator
                 End If
             End While
 
-            If i = 30 Then
+            If result <> 1 Then
                 Return False
             End If
 
@@ -106,7 +106,7 @@ Partial Public Class frmConfigurator
                 End If
             End While
 
-            If i = 30 Then
+            If result <= 0 Then
                 Return False
             End If
 

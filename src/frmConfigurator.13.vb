@@ -109,8 +109,8 @@ Partial Public Class frmConfigurator
                     End If
                     If (ANSWERID = -1) Then Return Result
                 End While
-                ' A counter of 30 after the loop is treated as a timeout.
-                If (COUNTER = 30) Then Return Result
+                ' Without a confirmation the loop has run out, which is treated as a timeout.
+                If (ANSWERID <> 1) Then Return Result
                 COUNTER = 0
                 While (COUNTER < 30)
                     Await Task.Delay(1000)
@@ -130,6 +130,7 @@ Partial Public Class frmConfigurator
 
                         End Using
                     Catch ex As Exception
+                        LogMessage(String.Format("Ошибка: SELECT [dbo].[fn_get_query_answer_1] {0}", ex.Message))
                         Return Result
                     End Try
                     ' Any positive result is the answer's ID, and it is handed to the decoder.
@@ -139,7 +140,7 @@ Partial Public Class frmConfigurator
                     End If
                     If (ANSWERID = -1) Then Return Result
                 End While
-                If (COUNTER = 30) Then Return Result
+                If (ANSWERID <= 0) Then Return Result
                 Await LoadData_DECODE_MAINSIMAsync(MODULID, ANSWERID)
                 Result = True
             End If

@@ -82,7 +82,7 @@ Partial Public Class frmConfigurator
                 Try
                     Return CInt(Await cmmn.ExecuteScalarAsync())
                 Catch ex As Exception
-                    ' This one returns -1 without logging the error.
+                    LogMessage($"Ошибка: EXECUTE [dbo].[sp_SET_CMD_PACKET_07]  {ex.Message}")
                     Return -1
                 End Try
             End Using
@@ -91,9 +91,9 @@ Partial Public Class frmConfigurator
 
     ''' <summary>
     ''' Every request is started at once, each on its own connection, so the inserts can run in any
-    ''' order. A failed insert yields -1, which Max ignores unless every insert failed. For results
-    ''' {12, -1, 15} the answer is 15; an empty list gives Integer.MinValue. The requests parameter
-    ''' hides the field of the same name.
+    ''' order. A failed insert yields -1, and then the whole batch gives -1. For results {12, 15}
+    ''' the answer is 15, for {12, -1, 15} it is -1; an empty list gives Integer.MinValue. The
+    ''' requests parameter hides the field of the same name.
     ''' </summary>
     Private Async Function GetMaxIDAsync(requests As List(Of Request)) As Task(Of Integer)
         ' Список задач для вставки данных
@@ -107,7 +107,7 @@ Partial Public Class frmConfigurator
         ' WhenAll still completes when single inserts fail, because INSERT_CMD_PACKET turns those
         ' errors into -1. An error from OpenAsync is not caught and faults the whole batch.
         Dim results As Integer() = Await Task.WhenAll(insertTasks)
-        Return If(results.Any(), results.Max(), Integer.MinValue) ' Используем Any() для проверки на пустоту
+        Return If(results.Any(), If(results.Contains(-1), -1, results.Max()), Integer.MinValue) ' Используем Any() для проверки на пустоту
     End Function
 
 End Class

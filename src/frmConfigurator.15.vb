@@ -201,9 +201,11 @@ Partial Public Class frmConfigurator
             UpdateSplashCaption(splash, $"Обработка данных...")
             maxid = Await GetMaxIDAsync(requests)
 
-            ' requests is a form field and holds the whole batch. It is cleared here so the next
-            ' save starts empty.
+            ' requests is a form field and holds the whole batch. It is cleared here, and in the
+            ' Catch below, so the next save starts empty.
             requests.Clear()
+            ' -1 means at least one insert of the batch failed.
+            If maxid = -1 Then Return False
 
             ' This id is read before the save command is issued. The answer poll below is keyed on
             ' it.
@@ -239,7 +241,7 @@ Partial Public Class frmConfigurator
                 If RES = 1 Then Exit Do
             Loop
 
-            If cpt >= 30 Then
+            If RES <> 1 Then
                 Return False
             Else
                 ' The counter is reset so the answer wait gets its own limit of about 60 s.
@@ -270,14 +272,16 @@ Partial Public Class frmConfigurator
                 ' Any positive answer counts as the module's reply and leaves the loop.
                 If RES_ANSWER > 0 Then GoTo FINISH_WAIT
             Loop
-FINISH_WAIT:
             ' If the loop runs out without a reply, cpt ends above 60 and the save is reported as
-            ' failed.
+            ' failed. A reply jumps past this check.
             If cpt >= 60 Then Return False
+FINISH_WAIT:
 
         Catch ex As Exception
+            requests.Clear()
             UpdateSplashCaption(splash, $"Ошибка ответа от модуля..")
             LogMessage($"Произошла ошибка: {ex.Message}")
+            Return False
         End Try
 
         Return True

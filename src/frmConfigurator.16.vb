@@ -42,7 +42,7 @@ Partial Public Class frmConfigurator
             I = 0
 
             While (I < 32)
-                If Me.DataGridView_Zone.Rows.Count < 0 Or I > Me.DataGridView_Zone.Rows.Count Then
+                If Me.DataGridView_Users.Rows.Count < 0 Or I >= Me.DataGridView_Users.Rows.Count Then
                     Exit While
                 End If
                 row = Me.DataGridView_Users.Rows(I)
@@ -142,10 +142,11 @@ Partial Public Class frmConfigurator
                 End While
 
                 UpdateSplashCaption(splash, String.Format("Передаем полльзователя №:{0}", I))
-                ' The section requests go as one batch; the MAXID from this call is overwritten by
-                ' the PWD insert, and only that insert is checked for -1.
+                ' The section requests go as one batch; -1 means one of its inserts failed. The
+                ' MAXID from this call is then overwritten by the PWD insert.
                 MAXID = Await Me.GetMaxIDAsync(Me.requests)
                 requests.Clear()
+                If (MAXID = -1) Then Return False
                 Dim enc As New ASCIIEncoding
                 'Ставим пароль 
                 ATTRIBUTE_NAME = "PWD"
@@ -230,7 +231,7 @@ Partial Public Class frmConfigurator
                     Exit While 'Exit of Counter
                 End If
             End While
-            If (counter >= 30) Then
+            If (SAVE_STATE <> 1) Then
                 Return False
             End If
 
@@ -269,13 +270,14 @@ Partial Public Class frmConfigurator
                     Exit While
                 End If
             End While
-            If (counter >= 60) Then
+            If (ANSWER <= 0) Then
                 Return False
             End If
         Catch ex As Exception
+            requests.Clear()
             UpdateSplashCaption(splash, "Ошибка ответа от модуля..")
             LogMessage($"Произошла ошибка: {ex.Message}")
-
+            Return False
 
         End Try
         Return True

@@ -5,13 +5,14 @@ Partial Public Class frmConfigurator
     Inherits Form
 
     ''' <summary>
-    ''' Returns False at the first failed section add, section delete or zone removal. A missing
-    ''' section for a zone, or a failed zone delete within a section, is only logged, and the save
-    ''' goes on.
+    ''' Returns False when the module has no card or its lookup fails, and at the first failed
+    ''' section add, section delete or zone removal. A missing section for a zone, or a failed zone
+    ''' delete within a section, is only logged, and the save goes on.
     ''' </summary>
     Private Async Function SaveConfigToBase() As Task(Of Boolean)
 
         Dim Card As Integer = Await GetCardIdByModulID(MODULID)
+        If Card <= 0 Then Return False
 
         Dim CardResult = GetSectionsAllResult()
 

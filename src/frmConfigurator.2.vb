@@ -141,8 +141,8 @@ Partial Public Class frmConfigurator
         ' painting happens later.
         signalLevel = Livel
         Panel_Signal_Livel.Invalidate() ' Перерисовываем панель
-        ' Создаем и настраиваем ToolTip
-        Dim toolTip As New ToolTip()
+        ' ToolTip создаётся один раз на форму и освобождается вместе с ней
+        Static toolTip As New ToolTip(components)
 
         ' Настраиваем время отображения примечания
         toolTip.AutoPopDelay = 5000    ' Время, в течение которого виден ToolTip (в миллисекундах)

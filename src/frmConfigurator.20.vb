@@ -115,7 +115,7 @@ Partial Public Class frmConfigurator
     ''' <summary>
     ''' SState is the section's state before the command, and success stores the opposite. A "Yes"
     ''' to the open-zones prompt calls this again with AllowArmWithError set to True. Other DONE
-    ''' values change nothing and show nothing.
+    ''' values (a timeout, a rejected command or an error) change nothing and show the error text.
     ''' </summary>
     Async Private Sub SectionAction(SState As Integer, SectionNum As Integer, AllowArmWithError As Boolean)
         Dim PCNid As Integer = frmMain.GLOBAL_PCNID
@@ -150,6 +150,8 @@ Partial Public Class frmConfigurator
                     Case Else
                         MessageBox.Show(result.DEF, "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End Select
+            Case Else
+                MessageBox.Show(result.DEF, "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Select
     End Sub
 End Class

@@ -195,9 +195,9 @@ Partial Public Class frmConfigurator
         End If
         If MyGrid.Columns(e.ColumnIndex).Name = "SENSORTYPE" Then
             e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-            ' A SENSORID above 0 marks a wireless zone. A wired label is shown only for enabled
-            ' zones, and disabled ones keep the raw value.
-            If Convert.ToInt32(MyGrid.Rows(e.RowIndex).Cells("SENSORID").Value) > 0 Then
+            ' A SENSORID above 0 marks a wireless zone; a NULL one counts as wired. A wired label
+            ' is shown only for enabled zones, and disabled ones keep the raw value.
+            If Not IsDBNull(MyGrid.Rows(e.RowIndex).Cells("SENSORID").Value) AndAlso Convert.ToInt32(MyGrid.Rows(e.RowIndex).Cells("SENSORID").Value) > 0 Then
                 e.Value = "Беспровод."
                 e.CellStyle.ForeColor = Color.Green
             Else
@@ -416,7 +416,9 @@ Partial Public Class frmConfigurator
             Dim comboBox As ComboBox = DirectCast(e.Control, ComboBox)
             currentColumnIndex = MyGrid.CurrentCell.ColumnIndex
             If Not handlerAttached Then
-                ' The flag keeps SelectionChangeCommitted from being subscribed more than once.
+                ' The timeout editors below clear the flag, so the handler is removed before it is
+                ' added again and SelectionChangeCommitted stays subscribed once.
+                RemoveHandler comboBox.SelectionChangeCommitted, AddressOf ComboBox_SelectionChanged
                 AddHandler comboBox.SelectionChangeCommitted, AddressOf ComboBox_SelectionChanged
                 handlerAttached = True
             End If

@@ -45,16 +45,15 @@ Partial Public Class frmConfigurator
                             Try
                                 Dim resultAwait As Boolean = Await LoadAllDataAsync(MODULID, MAXID)
                                 If Not resultAwait Then
-                                    ' This returns at once, so the Finally below enables saving
-                                    ' and closes the splash before the error dialog closes the
-                                    ' form.
+                                    ' This returns at once; the error dialog keeps its caption up,
+                                    ' then closes the splash and the form; saving is not enabled.
                                     ErrorSplashScreenDialog(NameOf(LoadAllDataAsync))
+                                Else
+                                    Me.btn_save_config.Enabled = True
+                                    CloseSplashScreen()
                                 End If
                             Catch ex As Exception
                                 ErrorSplashScreenDialog(ex.Message)
-                            Finally
-                                Me.btn_save_config.Enabled = True
-                                CloseSplashScreen()
                             End Try
                         End If
                     Else

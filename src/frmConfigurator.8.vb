@@ -138,7 +138,7 @@ Partial Public Class frmConfigurator
                 End Using
             End Using
         Catch ex As Exception
-
+            LogMessage($"Ошибка: EXECUTE [dbo].[sp_DECODE_ZONESIRENCONFIG] {ex.Message}.  Ошибка чтения настроек сирены!")
         End Try
     End Function
 

@@ -121,6 +121,7 @@ Partial Public Class frmConfigurator
     ''' </summary>
     Dim dt_ZONESTATE As New DataTable()
     Dim splash As frmSplashScreen
+    Dim brshToolTip As ToolTip
     Dim SectionState As New List(Of Integer)
     ' Объявляем переменные уровня формы
     Private currentColumnIndex As Integer

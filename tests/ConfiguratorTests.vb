@@ -272,6 +272,43 @@ Public Class ConfiguratorTests
         End Try
     End Sub
 
+    ' Модуль пропал со связи, пока конфигуратор открыт: отказ в команде показывается.
+    <Fact>
+    Public Sub ArmPartition_ModulOffline_ShowsRefusal()
+        Dim f = OpenConfigurator(1)
+        Try
+            Sql("UPDATE tbl_MODUL SET ONLINE = 0 WHERE ID = 1")
+            MenuClick(f.ContextMenuStripArm, f.lb_section_state_1, f.ToolStripMenuItem_Arm)
+            Assert.Equal("Модуль не в коннекте", Answer(DialogResult.OK))
+            Assert.Equal("#1 снят", OnUi(Function() f.lb_section_state_1.Text))
+        Finally
+            Sql("UPDATE tbl_MODUL SET ONLINE = 1 WHERE ID = 1")
+            CloseForm(f)
+        End Try
+    End Sub
+
+    ' Сколько подсказок (ToolTip) подписано на наведение мыши на элемент.
+    Private Shared Function ToolTipsOn(c As Control) As Integer
+        Return OnUi(Function()
+                        Dim events = CType(GetType(System.ComponentModel.Component).GetProperty("Events", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(c), System.ComponentModel.EventHandlerList)
+                        Dim handler = events(GetType(Control).GetField("MouseEnterEvent", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing))
+                        Return If(handler Is Nothing, 0, handler.GetInvocationList().Count(Function(d) TypeOf d.Target Is ToolTip))
+                    End Function)
+    End Function
+
+    <Fact>
+    Public Sub ReadConfigAgain_KeepsOneSignalToolTip()
+        Dim f = OpenConfigurator(1)
+        Try
+            Assert.Equal(1, ToolTipsOn(f.Panel_Signal_Livel))
+            Post(Sub() f.btn_ReadConfig.PerformClick())
+            WaitCaption(f, "Все параметры прочитаны!")
+            Assert.Equal(1, ToolTipsOn(f.Panel_Signal_Livel))
+        Finally
+            CloseForm(f)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ReadConfig_SyncsObjectCardSectionsAndZones()
         CloseForm(OpenConfigurator(2))
