@@ -122,10 +122,12 @@ Partial Public Class frmMain
 
     ' update the range buttons selected color
     Private Sub Timeline_HighlightRange(days As Integer)
+        ' The regular and bold fonts are made once, not on every call.
+        If _timelineRangeFonts Is Nothing Then _timelineRangeFonts = {New Drawing.Font(_timelineRanges(0).Font, FontStyle.Regular), New Drawing.Font(_timelineRanges(0).Font, FontStyle.Bold)}
         For Each b In _timelineRanges
             Dim isActive = CInt(b.Tag) = days
             b.BackColor = If(isActive, Color.FromArgb(230, 238, 246), Color.White)
-            b.Font = New Drawing.Font(b.Font, If(isActive, FontStyle.Bold, FontStyle.Regular))
+            b.Font = _timelineRangeFonts(If(isActive, 1, 0))
         Next
     End Sub
 

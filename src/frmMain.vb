@@ -47,6 +47,7 @@ Partial Public Class frmMain
     ''' ReadOnly fixes only the list reference, and the buttons in it can still be added or removed.
     ''' </summary>
     Private ReadOnly _timelineRanges As New List(Of Button)
+    Private _timelineRangeFonts As Drawing.Font()
     ''' <summary>
     ''' -1 can never match a DataGridView row index, which starts at 0, so it marks that no timeline
     ''' row is chosen yet.

@@ -96,6 +96,35 @@ Public Class MainWindowTests
         Assert.Equal(wasShown, New ZenlaRia.My.MySettings().ShowTimeline)
     End Sub
 
+    ' Колёсико над местом скрытой ленты (её сменила панель событий) ленте не достаётся.
+    <Fact>
+    Public Sub ShowEvents_HiddenTimelineLetsTheWheelPass()
+        Dim menu = Field(Of ToolStripMenuItem)(M, "_Menu_ShowTimeline")
+        Dim band = Field(Of SimTimeline)(M, "Timeline_Band")
+        Dim wasShown = OnUi(Function() menu.Checked)
+        SelectModul(1)
+        If wasShown Then OnUi(Sub() menu.PerformClick())
+        Try
+            OnUi(Sub() menu.PerformClick())
+            Assert.True(WaitUntil(Function() Field(Of Integer)(M, "_timelineModul") = 1), "Лента не загрузилась")
+            Dim centre = OnUi(Function() band.PointToScreen(New Drawing.Point(band.Width \ 2, band.Height \ 2)))
+            Dim wheel = Function() OnUi(Function()
+                                            Cursor.Position = centre
+                                            Dim msg = Message.Create(M.Handle, &H20A, New IntPtr(120 << 16), IntPtr.Zero)
+                                            Return CType(Field(Of Object)(band, "_catcher"), IMessageFilter).PreFilterMessage(msg)
+                                        End Function)
+            Assert.True(wheel())
+            OnUi(Sub() M.Menu_ShowEvents.PerformClick())
+            Assert.False(OnUi(Function() Field(Of Panel)(M, "Panel_Timeline").Visible))
+            Dim before = Field(Of Date)(band, "_from")
+            Assert.False(wheel())
+            Assert.Equal(before, Field(Of Date)(band, "_from"))
+        Finally
+            If OnUi(Function() M.Panel_Evants.Visible) Then OnUi(Sub() M.Menu_ShowEvents.PerformClick())
+            If OnUi(Function() menu.Checked) <> wasShown Then OnUi(Sub() menu.PerformClick())
+        End Try
+    End Sub
+
     ' Добавление, правка, сброс и удаление своего модуля; в таблице он стоит первым (сортировка по номеру).
     <Fact>
     Public Sub AddEditDeleteModul_ChangesTheListAndTheObjectCard()
