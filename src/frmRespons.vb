@@ -288,17 +288,11 @@ Public Class frmRespons
 
         Catch ex As Exception
             ' Проверка на системную ошибку дубликата записи в БД
-            If TypeOf ex Is SqlException Then
-                Dim sqlEx As SqlException = CType(ex, SqlException)
-                ' 2601 means this contact is already linked to the card. Every failure returns
-                ' False, so the dialog stays open.
-                If sqlEx.Number = 2601 Then
-                    ' Выводим сообщение о дубликате
-                    MessageBox.Show("Контактное лицо с таким номером уже было добавлено ранее.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                Else
-                    LogMessage($"EXECUTE [dbo].[sp_ADD_CARD_RESP]: {ex.Message}")
-                    MessageBox.Show($"Ошибка: {ex.Message}", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                End If
+            ' 2601 means this contact is already linked to the card; any other error is logged and
+            ' shown. Every failure returns False, so the dialog stays open.
+            If TypeOf ex Is SqlException AndAlso CType(ex, SqlException).Number = 2601 Then
+                ' Выводим сообщение о дубликате
+                MessageBox.Show("Контактное лицо с таким номером уже было добавлено ранее.", "Внимание!", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Else
                 LogMessage($"EXECUTE [dbo].[sp_ADD_CARD_RESP]: {ex.Message}")
                 MessageBox.Show($"Ошибка: {ex.Message}", "Ошибка!", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -89,24 +89,8 @@ Public Class MainWindowTests
             Assert.Equal(now.AddDays(-7), range("7 суток"))
             Assert.Equal(sessions(0).Starts, range("всё"))
             Assert.Equal(now.AddDays(-30), range("30 суток"))
-        Finally
-            OnUi(Sub() menu.PerformClick())
-            If wasShown Then OnUi(Sub() menu.PerformClick())
-        End Try
-        Assert.Equal(wasShown, New ZenlaRia.My.MySettings().ShowTimeline)
-    End Sub
 
-    ' Колёсико над местом скрытой ленты (её сменила панель событий) ленте не достаётся.
-    <Fact>
-    Public Sub ShowEvents_HiddenTimelineLetsTheWheelPass()
-        Dim menu = Field(Of ToolStripMenuItem)(M, "_Menu_ShowTimeline")
-        Dim band = Field(Of SimTimeline)(M, "Timeline_Band")
-        Dim wasShown = OnUi(Function() menu.Checked)
-        SelectModul(1)
-        If wasShown Then OnUi(Sub() menu.PerformClick())
-        Try
-            OnUi(Sub() menu.PerformClick())
-            Assert.True(WaitUntil(Function() Field(Of Integer)(M, "_timelineModul") = 1), "Лента не загрузилась")
+            ' Колёсико над лентой её масштабирует; над местом скрытой ленты (её сменила панель событий) ленте не достаётся.
             Dim centre = OnUi(Function() band.PointToScreen(New Drawing.Point(band.Width \ 2, band.Height \ 2)))
             Dim wheel = Function() OnUi(Function()
                                             Cursor.Position = centre
@@ -123,6 +107,7 @@ Public Class MainWindowTests
             If OnUi(Function() M.Panel_Evants.Visible) Then OnUi(Sub() M.Menu_ShowEvents.PerformClick())
             If OnUi(Function() menu.Checked) <> wasShown Then OnUi(Sub() menu.PerformClick())
         End Try
+        Assert.Equal(wasShown, New ZenlaRia.My.MySettings().ShowTimeline)
     End Sub
 
     ' Добавление, правка, сброс и удаление своего модуля; в таблице он стоит первым (сортировка по номеру).
