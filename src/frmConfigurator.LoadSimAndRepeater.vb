@@ -135,33 +135,30 @@ Partial Public Class frmConfigurator
                     cmdctypeptw.Parameters.Add("@ID", SqlDbType.Int).Value = ID
 
 
-                    Dim BS_CONN_STATUS1 As Integer
-                    Dim BS_CONN_STATUS2 As Integer
+                    Dim BS_CONN_STATUS As Integer
                     Dim readerctypeptw As SqlDataReader = Await cmdctypeptw.ExecuteReaderAsync()
                     While Await readerctypeptw.ReadAsync()
-                        Dim BS_PTwSS1 As String
-                        Dim BS_PTwSS2 As String
+                        Dim FrequencyLetter As String
                         Dim RBNumStr As Integer
                         ' Column 1 is read by position. Values of 16 and above are shown as Axem
                         ' with 16 subtracted, so 18 gives "Axem - 2". Lower values are shown as
                         ' MRF, so 5 gives "MRF - 5".
                         If (CInt(readerctypeptw.GetSqlValue(1).ToString) >= 16) Then
                             RBNumStr = CInt(readerctypeptw.GetSqlValue(1).ToString) - 16
-                            BS_PTwSS1 = "Axem - " + RBNumStr.ToString
+                            FrequencyLetter = "Axem - " + RBNumStr.ToString
                         Else
                             Dim RBNum As Integer
                             RBNum = CInt(readerctypeptw.GetSqlValue(1).ToString)
-                            BS_PTwSS1 = "MRF - " + RBNum.ToString
+                            FrequencyLetter = "MRF - " + RBNum.ToString
                         End If
-                        BS_CONN_STATUS1 = CInt(readerctypeptw("CONN_LOST"))
-                        BS_CONN_STATUS2 = CInt(readerctypeptw("CONN_LOST"))
+                        BS_CONN_STATUS = CInt(readerctypeptw("CONN_LOST"))
                         Dim MAJ_VER = CInt(readerctypeptw("MAJ_VER"))
                         Dim MIN_VER = CInt(readerctypeptw("MIN_VER"))
                         Dim NET_NUM = CInt(readerctypeptw("NET_NUM"))
                         If Not MAJ_VER = -1 Then
                             ' Example: MAJ_VER 3, MIN_VER 1, NET_NUM 7 and column value 5 give
                             ' "3,1(7,MRF - 5)".
-                            lb_brsh_inf.Text = MAJ_VER.ToString + "," + MIN_VER.ToString + "(" + NET_NUM.ToString + "," + BS_PTwSS1.ToString + ")"
+                            lb_brsh_inf.Text = MAJ_VER.ToString + "," + MIN_VER.ToString + "(" + NET_NUM.ToString + "," + FrequencyLetter + ")"
                             lb_brsh_inf.Visible = True
                             lb_brsh.Visible = True
                             ' Подсказка создаётся один раз на форму и освобождается вместе с ней.
@@ -171,7 +168,7 @@ Partial Public Class frmConfigurator
                         .ReshowDelay = 500,        ' Задержка при повторном появлении (мс)
                         .ShowAlways = True         ' Всегда показывать даже для неактивных окон
                     }
-                            brshToolTip.SetToolTip(lb_brsh_inf, "Версия БРШС -" + MAJ_VER.ToString + "," + MIN_VER.ToString + "(Номер сети -" + NET_NUM.ToString + ", Частотная литера -" + BS_PTwSS1.ToString + ")")
+                            brshToolTip.SetToolTip(lb_brsh_inf, "Версия БРШС -" + MAJ_VER.ToString + "," + MIN_VER.ToString + "(Номер сети -" + NET_NUM.ToString + ", Частотная литера -" + FrequencyLetter + ")")
 
                         End If
                     End While
