@@ -26,8 +26,8 @@ Partial Public Class frmConfigurator
                     cmd.Parameters.Add("@SECTIONID", SqlDbType.Int).Value = SectionID
                     Await cmd.ExecuteNonQueryAsync
                 Finally
-                    If (Not (cmd) Is Nothing) Then
-                        CType(cmd, IDisposable).Dispose
+                    If cmd IsNot Nothing Then
+                        cmd.Dispose()
                     End If
                 End Try
             End Using
@@ -50,8 +50,8 @@ Partial Public Class frmConfigurator
                     cmd.Parameters.Add("@ZONEID", SqlDbType.Int).Value = ZoneID
                     Await cmd.ExecuteNonQueryAsync
                 Finally
-                    If (Not (cmd) Is Nothing) Then
-                        CType(cmd, IDisposable).Dispose
+                    If cmd IsNot Nothing Then
+                        cmd.Dispose()
                     End If
                 End Try
             End Using
@@ -76,8 +76,8 @@ Partial Public Class frmConfigurator
                     cmd.Parameters.Add("@SECTIONID", SqlDbType.Int).Value = SectionID
                     Await cmd.ExecuteNonQueryAsync
                 Finally
-                    If (Not (cmd) Is Nothing) Then
-                        CType(cmd, IDisposable).Dispose
+                    If cmd IsNot Nothing Then
+                        cmd.Dispose()
                     End If
                 End Try
             End Using

@@ -3,7 +3,6 @@ Partial Public Class frmConfigurator
 
 #Region "SaveConfiguration"
     Private Async Sub btn_save_config_Click(sender As Object, e As EventArgs) Handles btn_save_config.Click
-        Dim clickedButton = CType(sender, Button)
         Try
             If TabControl.SelectedIndex = 0 Then ' Сохраняем зоны
                 ' Проверяем, находится ли таблица в режиме редактирования
