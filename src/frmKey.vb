@@ -2,7 +2,6 @@ Imports System.Text.RegularExpressions
 
 Public Class frmKey
 
-    Private _key As String
     Private _KeyValue As String
 
     Public Sub New(ByVal key As String)
@@ -80,10 +79,9 @@ Public Class frmKey
         Dim key As String = TextBox_key.Text
 
         Try
-            Dim hexRom As String = key
             ' The box shows the bytes reversed, so they are flipped back to ROM order first. An
             ' odd or wrong length raises an ArgumentException, which the Catch below handles.
-            If Not ValidateRomCrc8(ReverseHexBytes(hexRom)) Then
+            If Not ValidateRomCrc8(ReverseHexBytes(key)) Then
                 MessageBox.Show("Контрольная сумма CRC8 не совпадает!", "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return
             End If
