@@ -436,14 +436,14 @@ Partial Public Class frmConfigurator
                 ' Editing controls are reused across cells, so handlers are removed before adding
                 ' to keep them from stacking up.
                 RemoveHandler textBox.KeyPress, AddressOf TextBox_KeyPress
-                RemoveHandler textBox.TextChanged, AddressOf TextBox_TextChanged_
+                RemoveHandler textBox.TextChanged, AddressOf TimeoutTextBox_TextChanged
                 AddHandler textBox.KeyPress, AddressOf TextBox_KeyPress
-                AddHandler textBox.TextChanged, AddressOf TextBox_TextChanged_
+                AddHandler textBox.TextChanged, AddressOf TimeoutTextBox_TextChanged
             End If
         End If
     End Sub
 
-    Private Sub TextBox_TextChanged_(sender As Object, e As EventArgs)
+    Private Sub TimeoutTextBox_TextChanged(sender As Object, e As EventArgs)
         Dim textBox As TextBox = DirectCast(sender, TextBox)
         If textBox.Tag IsNot Nothing Then
             Dim Maxval As Integer = CInt(textBox.Tag)

@@ -23,14 +23,14 @@ Partial Public Class frmConfigurator
                         While Await reader.ReadAsync()
                             ' A NULL PT or ID cannot convert to Integer and throws, which ends the
                             ' load with False.
-                            Dim parameterIndex As Integer = reader("PT")
+                            Dim packetType As Integer = reader("PT")
                             Dim MessageNum As Integer = reader("ID")
 
                             ' Runs for every returned row before the PT dispatch, not once per
                             ' load.
                             Await LoadModulInfoAsync(ModulID) ' Считаем базовую информацию о модуле
                             UpdateSplashCaption(splash, "Загрузка информации о модуле...")
-                            Select Case parameterIndex
+                            Select Case packetType
 
 
                                 Case 11
@@ -70,7 +70,7 @@ Partial Public Class frmConfigurator
                                     Await LoadData_DECODE_ZONESTATEAsync(ModulID, MessageNum, CInt(Ch_ATZ.Checked))
 
                                     UpdateSplashCaption(splash, "Состояние разделов")
-                                    Await LoadDatasp_DECODE_SECTIONSTATEAsync(ModulID, MessageNum)
+                                    Await LoadData_DECODE_SECTIONSTATEAsync(ModulID, MessageNum)
 
                                 Case 19 ' === Загружаем SIM-карту ===
                                     UpdateSplashCaption(splash, "Загрузка информации о SIM...")

@@ -108,7 +108,7 @@ Partial Public Class frmConfigurator
 
 
     End Function
-    Protected Async Function LoadDatasp_DECODE_SECTIONSTATEAsync(MODULID As Integer, ID As Integer) As Task
+    Protected Async Function LoadData_DECODE_SECTIONSTATEAsync(MODULID As Integer, ID As Integer) As Task
 
         Try
             ' Clearing before the query means that if it fails, no sections from an earlier load

@@ -230,7 +230,7 @@ Partial Public Class frmConfigurator
         End If
     End Sub
 
-    Private Sub TextBox__Siren_TextChanged(sender As Object, e As EventArgs, ValLen As Integer)
+    Private Sub TextBox_Siren_TextChanged(sender As Object, e As EventArgs, ValLen As Integer)
         Dim textBox As TextBox = CType(sender, TextBox)
         If textBox.Text = "" Then Exit Sub
         Dim number As Integer
@@ -245,15 +245,15 @@ Partial Public Class frmConfigurator
     End Sub
 
     Private Sub txb_SIREN_ALARM_TIME_TextChanged(sender As Object, e As EventArgs) Handles txb_SIREN_ALARM_TIME.TextChanged
-        TextBox__Siren_TextChanged(sender, e, 360)
+        TextBox_Siren_TextChanged(sender, e, 360)
     End Sub
 
     Private Sub txb_SIREN_ALARM_TIME_OFF_TextChanged(sender As Object, e As EventArgs) Handles txb_SIREN_ALARM_TIME_OFF.TextChanged
-        TextBox__Siren_TextChanged(sender, e, 240)
+        TextBox_Siren_TextChanged(sender, e, 240)
     End Sub
 
     Private Sub txb_SIREN_ALARM_TIME_ON_TextChanged(sender As Object, e As EventArgs) Handles txb_SIREN_ALARM_TIME_ON.TextChanged
-        TextBox__Siren_TextChanged(sender, e, 240)
+        TextBox_Siren_TextChanged(sender, e, 240)
     End Sub
 #End Region
 

@@ -114,7 +114,7 @@ Partial Public Class frmConfigurator
                 ZONENUM = ZONENUM + 1
                 Dim cellValue As Object
                 Dim SAVE_BOOL_VALUE As Integer
-                Dim ZONE_NUMBER As Integer
+                Dim ZONE_TYPE As Integer
                 Dim SAVE_CMP_VALUE As Integer
                 param = "ZONE_" & ZONENUM.ToString()
 
@@ -164,9 +164,9 @@ Partial Public Class frmConfigurator
                 value = "ZONETYPE"
                 cellValue = row.Cells(value).Value
                 If IsParadox(ModulType) Then
-                    ZONE_NUMBER = If(Not IsDBNull(cellValue), Convert.ToInt32(cellValue), 0) + 1
+                    ZONE_TYPE = If(Not IsDBNull(cellValue), Convert.ToInt32(cellValue), 0) + 1
                 Else
-                    ZONE_NUMBER = If(Not IsDBNull(cellValue), Convert.ToInt32(cellValue), 0)
+                    ZONE_TYPE = If(Not IsDBNull(cellValue), Convert.ToInt32(cellValue), 0)
                 End If
                 Dim I As Integer
                 Dim CMP_VAL As Integer = 0
@@ -176,7 +176,7 @@ Partial Public Class frmConfigurator
                     If I > SectionCount Then Exit For
                     Await Task.Delay(2)
                     value = "SECTION_" & I.ToString()
-                    If ZONE_NUMBER = 0 Then
+                    If ZONE_TYPE = 0 Then
                         SAVE_BOOL_VALUE = 0
                         requests.Add(CreateRequest(SID, MODUL, packet_part, packet_type, param, value, SAVE_BOOL_VALUE))
                     Else
@@ -188,9 +188,9 @@ Partial Public Class frmConfigurator
                 Next
                 value = "ZONE_TYPE"
                 If IsParadox(ModulType) Then
-                    SAVE_CMP_VALUE = ZONE_NUMBER
+                    SAVE_CMP_VALUE = ZONE_TYPE
                 ElseIf CMP_VAL > 0 Then
-                    SAVE_CMP_VALUE = ZONE_NUMBER
+                    SAVE_CMP_VALUE = ZONE_TYPE
                 Else
                     SAVE_CMP_VALUE = 0
                 End If
