@@ -138,10 +138,10 @@ Partial Public Class frmConfigurator
                 ' States other than 0 and 1 leave the label's text and color as they were, though
                 ' the menu and Tag are still set.
                 Select Case SState
-                    Case 0
+                    Case ZenlaRia.SectionState.Disarmed
                         .Text = $"#{SectionNum} снят"
                         .BackColor = Color.DarkSeaGreen
-                    Case 1
+                    Case ZenlaRia.SectionState.Armed
                         .Text = $"#{SectionNum} охр"
                         .BackColor = Color.LightCoral
                 End Select
@@ -211,7 +211,6 @@ Partial Public Class frmConfigurator
             e.CellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
         End If
         If MyGrid.Columns(e.ColumnIndex).Name = "MON" Then
-            Dim cell As DataGridViewComboBoxCell = DirectCast(MyGrid.Rows(e.RowIndex).Cells("CONPARAMS"), DataGridViewComboBoxCell)
             ' Any MON value other than 1, including DBNull, is shown blank.
             If e.Value IsNot Nothing AndAlso e.Value.ToString() = "1" Then
                 e.Value = "Включен"

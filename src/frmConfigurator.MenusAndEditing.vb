@@ -45,8 +45,8 @@ Partial Public Class frmConfigurator
             ToolStripMenuItem_Disarm.Enabled = False
             ToolStripMenuItem_Arm.Enabled = False
         Else
-            ToolStripMenuItem_Disarm.Enabled = If(SectionState(SectionIndex) = 0, False, True)
-            ToolStripMenuItem_Arm.Enabled = If(SectionState(SectionIndex) = 0, True, False)
+            ToolStripMenuItem_Disarm.Enabled = If(SectionState(SectionIndex) = ZenlaRia.SectionState.Disarmed, False, True)
+            ToolStripMenuItem_Arm.Enabled = If(SectionState(SectionIndex) = ZenlaRia.SectionState.Disarmed, True, False)
         End If
 
     End Sub
