@@ -94,13 +94,12 @@ Public Class frmModul
 
         Return True
     End Function
-    Private Function CompareModulIMEI(newIMEI As String) As AcceptRejectRule
+    Private Function CompareModulIMEI(newIMEI As String) As Boolean
         If _IMEI = newIMEI Then
-            ' -1 converts to True when this result is used in the OrElse on Apply, and None (0) to
-            ' False, so an unchanged IMEI skips the duplicate lookup.
-            Return CType(-1, AcceptRejectRule)
+            ' True in the OrElse on Apply, so an unchanged IMEI skips the duplicate lookup.
+            Return True
         Else
-            Return AcceptRejectRule.None
+            Return False
         End If
     End Function
     Private Sub btnApply_Click(sender As Object, e As EventArgs) Handles btnApply.Click
