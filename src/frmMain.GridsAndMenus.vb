@@ -35,11 +35,11 @@ Partial Public Class frmMain
         Dim dataGridView As DataGridView = CType(sender, DataGridView)
         Dim gridcell = DataGridView_Moduls.Rows(e.RowIndex).Cells(e.ColumnIndex)
 
-        Dim id = dataGridView.Rows(e.RowIndex).Cells("STATUS").Value
+        Dim statusValue = dataGridView.Rows(e.RowIndex).Cells("STATUS").Value
         Dim IsOnline = False
-        If id IsNot Nothing Then
+        If statusValue IsNot Nothing Then
             ' Exact match only. The STATUS colouring below trims first, but this flag does not.
-            If id.ToString = "ONLINE" Then
+            If statusValue.ToString = "ONLINE" Then
                 IsOnline = True
             Else
                 IsOnline = False
@@ -259,19 +259,19 @@ Partial Public Class frmMain
     ''' </summary>
     Private Sub MergeDataTables(existingTable As DataTable, newTable As DataTable)
 
-        For Each atx As DataRow In newTable.Rows
+        For Each row As DataRow In newTable.Rows
             ' The key is the same for every row and is only read here, not changed.
             Dim keyColumns = newTable.PrimaryKey
             If keyColumns.Length > 0 Then
                 Dim existingRow = existingTable.Rows.Find(
-                keyColumns.Select(Function(c) atx(c)).ToArray()
+                keyColumns.Select(Function(c) row(c)).ToArray()
             )
                 If existingRow Is Nothing Then
                     ' If the row doesn't exist, import it
-                    existingTable.ImportRow(atx)
+                    existingTable.ImportRow(row)
                 End If
             Else
-                existingTable.ImportRow(atx)
+                existingTable.ImportRow(row)
             End If
         Next
     End Sub
