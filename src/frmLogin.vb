@@ -304,8 +304,8 @@ Public Class frmLogin
                 Await cnn.OpenAsync()
                 Using cmd As New SqlCommand("SELECT [ID] ,[EMAIL] ,[PWD] ,[TOKEN] ,[ENA] ,[PCN] FROM [dbo].[tbl_USER_SH] WHERE [EMAIL]=@EMAIL AND [PWD]=@PWD",
                                             cnn)
-                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim.ToString
-                    cmd.Parameters.Add("@PWD", SqlDbType.VarChar).Value = password.Trim.ToString
+                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim
+                    cmd.Parameters.Add("@PWD", SqlDbType.VarChar).Value = password.Trim
 
                     Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
@@ -338,7 +338,7 @@ Public Class frmLogin
                 Await cnn.OpenAsync()
                 Using cmd As New SqlCommand("SELECT [ID] ,[EMAIL] ,[PWD] ,[TOKEN] ,[ENA] ,[PCN] FROM [dbo].[tbl_USER_SH] WHERE [EMAIL]=@EMAIL",
                                             cnn)
-                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim.ToString
+                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim
 
                     Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
@@ -374,11 +374,10 @@ Public Class frmLogin
     End Function
 
     Public Async Function SendRegisterUserEmailMessag(email As String, Token As String) As Task(Of Boolean)
-        Dim emailTo As String = email
         Dim message As String = $"Для подтверждения регистрации, перейдите по этой ссылке: {httpServerName}/Confirm.aspx?token={Token}"
         Dim subject As String = "Регистрации ZenlaRia"
         Dim emailSender As New EmailSender()
-        Return Await emailSender.SendEmailAsync(emailTo, message, subject)
+        Return Await emailSender.SendEmailAsync(email, message, subject)
     End Function
 
     Private Async Function RegisterUser(email As String, password As String) As Task(Of Boolean)
@@ -439,14 +438,13 @@ Public Class frmLogin
                 Await cnn.OpenAsync()
                 Using cmd As New SqlCommand("SELECT [ID] ,[EMAIL] ,[PWD] ,[TOKEN] ,[ENA] ,[PCN] FROM [dbo].[tbl_USER_SH] WHERE [EMAIL]=@EMAIL",
                                             cnn)
-                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim.ToString
+                    cmd.Parameters.Add("@EMAIL", SqlDbType.VarChar).Value = email.Trim
 
                     Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
 
                         If reader.HasRows Then
                             If Await reader.ReadAsync Then
-                                Dim tokenValue As String = If(IsDBNull(reader.Item("TOKEN")), "", reader.Item("TOKEN").ToString())
-                                Token = tokenValue
+                                Token = If(IsDBNull(reader.Item("TOKEN")), "", reader.Item("TOKEN").ToString())
                             End If
                         End If
                     End Using
@@ -460,11 +458,10 @@ Public Class frmLogin
     End Function
 
     Private Async Function SendForgetPasswordEmailMessag(email As String, Token As String) As Task(Of Boolean)
-        Dim emailTo As String = email
         Dim message As String = $"Для восстановления пароля, перейдите по этой ссылке: {httpServerName}/ForgetPassword.aspx?token={Token}"
         Dim subject As String = "Восстановление пароля ZenlaRia"
         Dim emailSender As New EmailSender()
-        Return Await emailSender.SendEmailAsync(emailTo, message, subject)
+        Return Await emailSender.SendEmailAsync(email, message, subject)
     End Function
 
     Private Async Sub btnForget_Click(sender As Object, e As EventArgs) Handles btnForget.Click
