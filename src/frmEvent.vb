@@ -77,7 +77,7 @@ Partial Public Class frmEvent
     ''' (1, 3, 5 … capped at 10) and the delay drops by 10 ms down to 10 ms. From 40 that gives
     ''' 41, 44, 49, 56, 65, 75, 85, 95, 100.
     ''' </summary>
-    Private Async Function StartLoadDataWithProgressBarAccelerationBoolean(_task As Task(Of DataTable)) As Task(Of DataTable)
+    Private Async Function StartLoadDataWithProgressBarAcceleration(_task As Task(Of DataTable)) As Task(Of DataTable)
         ProgressBar.Value = 0
         Dim taskCompleted As Boolean = False
         Dim speed As Integer = 100
@@ -166,7 +166,7 @@ Partial Public Class frmEvent
         End If
         ' LoadDataAsync is already running when it is passed in, so loading and the bar
         ' animation overlap.
-        Dim resultTable As DataTable = Await StartLoadDataWithProgressBarAccelerationBoolean(LoadDataAsync(frmMain.GLOBAL_PCNID))
+        Dim resultTable As DataTable = Await StartLoadDataWithProgressBarAcceleration(LoadDataAsync(frmMain.GLOBAL_PCNID))
         If IsNothing(resultTable) Then
             MessageBox.Show("Данные не загружены", "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.Close()

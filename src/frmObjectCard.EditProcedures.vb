@@ -70,7 +70,7 @@ Partial Public Class frmObjectCard
     ''' Only the section number and name come from the caller. The password, description and
     ''' flag are the same fixed values on every call.
     ''' </summary>
-    Private Async Function EditSectioonDef(SectionID As Integer, SectionNum As Integer, SectionName As String) As Task(Of Boolean)
+    Private Async Function EditSectionDef(SectionID As Integer, SectionNum As Integer, SectionName As String) As Task(Of Boolean)
         Try
             Using con = New SqlConnection(ConString)
                 Await con.OpenAsync()

@@ -129,7 +129,7 @@ Partial Public Class frmObjectCard
                 Dim sectionDef As Object = dataGridView.Rows(e.RowIndex).Cells("4").Value
                 If sectionDef IsNot Nothing AndAlso
                         IsNumeric(sectionDef) Then
-                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditSectioonDef(CInt(SECTIONID.ToString()), CInt(sectionDef.ToString()), editedCellValue))
+                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditSectionDef(CInt(SECTIONID.ToString()), CInt(sectionDef.ToString()), editedCellValue))
 
                 End If
             End If

@@ -143,7 +143,7 @@ Public Class frmRespons
         End If
     End Sub
 
-    Private Sub btnCansel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
+    Private Sub btnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         ' Tag holds the mode. 0 (the designer stores "0") closes the dialog, while 1 only leaves
         ' edit mode and keeps the dialog open.
         If CType(sender, Button).Tag = 0 Then
