@@ -38,13 +38,13 @@ Partial Public Class frmObjectCard
     ''' Only the zone number and definition text come from the caller. Type and kind are always
     ''' sent as 1, and the flag and both delays as 0.
     ''' </summary>
-    Private Async Function EditZoneDef(zonedId As Integer, SectionId As Integer, ZoneNum As Integer, def As String) As Task(Of Boolean)
+    Private Async Function EditZoneDef(zoneId As Integer, SectionId As Integer, ZoneNum As Integer, def As String) As Task(Of Boolean)
         Try
             Using con = New SqlConnection(ConString)
                 Await con.OpenAsync()
                 Using Com1 = New SqlCommand("EXECUTE [dbo].[sp_EDIT_ZONE] @ZONEID ,@SECTIONID ,@NUM ,@TYPE  ,@KIND ,@DEF  ,@FLAG ,@DELAYIN ,@DELAYOUT", con)
                     With Com1.Parameters
-                        .Add("@ZONEID", SqlDbType.Int).Value = zonedId
+                        .Add("@ZONEID", SqlDbType.Int).Value = zoneId
                         .Add("@SECTIONID", SqlDbType.Int).Value = SectionId
                         .Add("@NUM", SqlDbType.Int).Value = ZoneNum
                         .Add("@TYPE", SqlDbType.Int).Value = 1

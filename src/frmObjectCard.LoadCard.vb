@@ -42,19 +42,19 @@ Partial Public Class frmObjectCard
                 Using cmd As New SqlCommand("SELECT [ID],[NUM], [NAME] FROM [dbo].[tbl_SECTION] WHERE [CARD]=@CARD AND DT_DELETE IS NULL", cn)
                     cmd.Parameters.Add("@CARD", SqlDbType.Int).Value = id
                     Dim reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
-                    Dim Num As Integer
+                    Dim sectionId As Integer
                     While reader.Read()
-                        Num = Convert.ToInt32(reader("ID"))
+                        sectionId = Convert.ToInt32(reader("ID"))
                         dt.Rows.Add(0, Convert.ToInt32(reader("ID")), 0, String.Format("Рездел №{0}", reader("NUM")), reader("NAME").ToString(), 0, CInt(reader("NUM")))
                         ' GetZones returns Nothing after showing its own error, so the section row
                         ' stays and only its zones are skipped.
-                        Dim result As DataTable = Await GetZones(Num)
+                        Dim result As DataTable = Await GetZones(sectionId)
                         If IsNothing(result) = False Then
                             If result.Rows.Count > 0 Then
                                 For Each row As DataRow In result.Rows
                                     ' A NULL zone NUM becomes an empty string, and CInt on it
                                     ' throws into the outer Catch, leaving the grid unbound.
-                                    dt.Rows.Add(0, 0, Convert.ToInt32(row("ID")), String.Format("Зона №{0}", row("NUM")), row("DEF").ToString(), CInt(row("NUM").ToString()), Num)
+                                    dt.Rows.Add(0, 0, Convert.ToInt32(row("ID")), String.Format("Зона №{0}", row("NUM")), row("DEF").ToString(), CInt(row("NUM").ToString()), sectionId)
                                 Next
                             End If
                         End If
@@ -81,7 +81,7 @@ Partial Public Class frmObjectCard
         End Try
     End Function
 
-    Private Async Function GetZones(idsectionid As String) As Task(Of DataTable)
+    Private Async Function GetZones(sectionId As String) As Task(Of DataTable)
         Dim dt As New DataTable
         Try
             Using cn As New SqlConnection(Me.ConString)
@@ -89,7 +89,7 @@ Partial Public Class frmObjectCard
                 Using cmd = New SqlCommand("SELECT [ID],[NUM],[DEF] FROM dbo.fn_get_zones(@SECTIONID) ORDER BY NUM", cn)
                     ' The string is passed to an Int parameter and converted when the command
                     ' runs, so a non-numeric value fails there and is caught below.
-                    cmd.Parameters.Add("@SECTIONID", SqlDbType.Int).Value = idsectionid
+                    cmd.Parameters.Add("@SECTIONID", SqlDbType.Int).Value = sectionId
                     Using reader As SqlDataReader = Await cmd.ExecuteReaderAsync()
                         dt.Load(reader)
                     End Using

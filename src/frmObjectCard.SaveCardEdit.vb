@@ -126,10 +126,10 @@ Partial Public Class frmObjectCard
         If SECTIONID IsNot Nothing AndAlso
                 IsNumeric(SECTIONID) Then
             If CInt(SECTIONID.ToString()) > 0 Then
-                Dim sectionDef As Object = dataGridView.Rows(e.RowIndex).Cells("4").Value
-                If sectionDef IsNot Nothing AndAlso
-                        IsNumeric(sectionDef) Then
-                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditSectionDef(CInt(SECTIONID.ToString()), CInt(sectionDef.ToString()), editedCellValue))
+                Dim sectionNum As Object = dataGridView.Rows(e.RowIndex).Cells("4").Value
+                If sectionNum IsNot Nothing AndAlso
+                        IsNumeric(sectionNum) Then
+                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditSectionDef(CInt(SECTIONID.ToString()), CInt(sectionNum.ToString()), editedCellValue))
 
                 End If
             End If
@@ -138,13 +138,13 @@ Partial Public Class frmObjectCard
         If ZONEID IsNot Nothing AndAlso
                 IsNumeric(ZONEID) Then
             If CInt(ZONEID.ToString()) > 0 Then
-                Dim sectionDef As Object = dataGridView.Rows(e.RowIndex).Cells("3").Value
-                Dim zoneDef As Object = dataGridView.Rows(e.RowIndex).Cells("4").Value
-                If sectionDef IsNot Nothing AndAlso
-                                        IsNumeric(sectionDef) AndAlso
-                                        zoneDef IsNot Nothing AndAlso
-                                        IsNumeric(zoneDef) Then
-                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditZoneDef(CInt(ZONEID.ToString()), CInt(zoneDef.ToString()), CInt(sectionDef.ToString()), editedCellValue))
+                Dim zoneNum As Object = dataGridView.Rows(e.RowIndex).Cells("3").Value
+                Dim zoneSectionId As Object = dataGridView.Rows(e.RowIndex).Cells("4").Value
+                If zoneNum IsNot Nothing AndAlso
+                                        IsNumeric(zoneNum) AndAlso
+                                        zoneSectionId IsNot Nothing AndAlso
+                                        IsNumeric(zoneSectionId) Then
+                    result = Await StartLoadDataWithProgressBarAccelerationBoolean(EditZoneDef(CInt(ZONEID.ToString()), CInt(zoneSectionId.ToString()), CInt(zoneNum.ToString()), editedCellValue))
 
                 End If
             End If
