@@ -99,9 +99,7 @@ Partial Public Class frmObjectCard
         ' A non-positive ID means no card row was found, so nothing is written.
         If _dataCard_ID <= 0 Then Return False
 
-        Dim _result As Boolean = Await EditCard_mob_alarm_btn(_dataCard_ID, mob_alarm_btn)
-
-        Return _result
+        Return Await EditCard_mob_alarm_btn(_dataCard_ID, mob_alarm_btn)
 
     End Function
 

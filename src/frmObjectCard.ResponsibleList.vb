@@ -28,18 +28,14 @@ Partial Public Class frmObjectCard
         End With
 
         Try
-            Dim Connection1 As SqlConnection
-            Connection1 = New SqlConnection(ConString)
-            Using Connection1
+            Using Connection1 As New SqlConnection(ConString)
                 Await Connection1.OpenAsync()
-                Dim command1 As SqlCommand
                 ' CROSS APPLY drops contacts that have no row from fn_get_card_resp_full2, and
                 ' only option rows with ID 2 are kept. If PREFIX or PHONE is NULL, FULLPHONE is
                 ' NULL and becomes an empty string below.
                 Dim sql = "SELECT S.ID,S.FIO, S.[PREFIX] + S.[PHONE] as FULLPHONE, S.NUM, F.Z1,F.Z2,F.Z3,F.Z4,F.Z5,F.Z6,F.Z7,F.Z8, F.ID as OPTIONID FROM [dbo].[fn_get_card_resp] (@CARDID ,0)  as S CROSS APPLY [dbo].[fn_get_card_resp_full2] (S.ID) as F WHERE F.ID=2 ORDER BY S.ID"
-                command1 = New SqlCommand(sql, Connection1)
 
-                Using command1
+                Using command1 As New SqlCommand(sql, Connection1)
                     command1.Parameters.Add("@CARDID", SqlDbType.Int).Value = cardid
 
                     Using reader = Await command1.ExecuteReaderAsync()

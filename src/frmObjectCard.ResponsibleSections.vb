@@ -88,8 +88,7 @@ Partial Public Class frmObjectCard
         Try
             ' The procedure runs twice, with OP = 1 and then OP = 2, each on its own connection. A
             ' nonzero RES from the first run stops before the second.
-            For i = 1 To 2
-                Dim OP As Integer = i
+            For OP = 1 To 2
                 Using connection As New SqlConnection(ConString)
                     Await connection.OpenAsync()
                     Using command As New SqlCommand("EXECUTE [dbo].[sp_SET_USER_SECTION_OPT] @CFIO, @OP, @S1, @S2, @S3, @S4, @S5, @S6, @S7, @S8", connection)
