@@ -80,7 +80,7 @@ Partial Public Class frmEvent
     Private Async Function StartLoadDataWithProgressBarAcceleration(_task As Task(Of DataTable)) As Task(Of DataTable)
         ProgressBar.Value = 0
         Dim taskCompleted As Boolean = False
-        Dim speed As Integer = 100
+        Dim delay As Integer = 100
         Dim [step] As Integer = 1
 
         ' Создаем обертку для задачи, чтобы обновлять ProgressBar
@@ -90,7 +90,7 @@ Partial Public Class frmEvent
                                                 ' has filled. If loading takes longer than about 10
                                                 ' s, the bar fills first and stops.
                                                 While ProgressBar.Value < 100
-                                                    Thread.Sleep(speed)
+                                                    Thread.Sleep(delay)
 
                                                     ' Invoke on a closed or disposed form would throw,
                                                     ' so the loop exits first.
@@ -106,7 +106,7 @@ Partial Public Class frmEvent
                                                                                  Else
                                                                                      ProgressBar.Value = Math.Min(100, ProgressBar.Value + [step])
                                                                                      [step] = Math.Min(10, [step] + 2)
-                                                                                     speed = Math.Max(10, speed - 10)
+                                                                                     delay = Math.Max(10, delay - 10)
                                                                                  End If
                                                                              End Sub))
                                                     Catch ex As InvalidOperationException

@@ -98,14 +98,14 @@ Partial Public Class frmObjectCard
 
     Private Sub ContextMenuStrip_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip.Opening
         Dim dgv As DataGridView = DataGridView_Resp
-        Dim isGridTrue As Boolean
+        Dim hasRows As Boolean
         ' Delete is enabled only when the persons grid has at least one row. Add is not changed
         ' here.
         If dgv.Rows.Count > 0 AndAlso dgv.Columns.Count >= 0 Then
-            isGridTrue = True
+            hasRows = True
         End If
 
-        Del_ToolStripMenuItem.Enabled = isGridTrue
+        Del_ToolStripMenuItem.Enabled = hasRows
     End Sub
 
     Private Sub DataGridView_Resp_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles DataGridView_Resp.CellPainting
