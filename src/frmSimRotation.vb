@@ -271,8 +271,8 @@ Public Class frmSimRotation
 
             row("SIM1_STATE") = StateOrNull(raw_row("SIM1_PRESENT"), raw_row("SIM1_STATE"))
             row("SIM2_STATE") = StateOrNull(raw_row("SIM2_PRESENT"), raw_row("SIM2_STATE"))
-            row("RES_STATE") = If(IsDBNull(raw_row("RESERVE_STATE")) = False, raw_row("RESERVE_STATE"), System.DBNull.Value)
-            row("WORST") = If(IsDBNull(raw_row("WORST_SIM_STATE")) = False, raw_row("WORST_SIM_STATE"), System.DBNull.Value)
+            row("RES_STATE") = raw_row("RESERVE_STATE")
+            row("WORST") = raw_row("WORST_SIM_STATE")
             ' Presence flags default to 0, so null counts as absent.
             row("SIM1_PRESENT") = If(IsDBNull(raw_row("SIM1_PRESENT")) = False, raw_row("SIM1_PRESENT"), 0)
             row("SIM2_PRESENT") = If(IsDBNull(raw_row("SIM2_PRESENT")) = False, raw_row("SIM2_PRESENT"), 0)
@@ -325,7 +325,7 @@ Public Class frmSimRotation
     Private Shared Function StateOrNull(present As Object, state As Object) As Object
         ' An absent SIM gives a null state, so its cell stays grey even when a state was recorded.
         If IsDBNull(present) OrElse CInt(present) = 0 Then Return System.DBNull.Value
-        Return If(IsDBNull(state), DirectCast(System.DBNull.Value, Object), state)
+        Return state
     End Function
 
     ' Фильтр по состоянию накладывается на представление, счётчики считаются по всей таблице.
