@@ -346,7 +346,7 @@ Public Class frmConfigDraroVex
         ' The reload fires only when the counter equals exactly 100. It starts at 0 and steps by
         ' 2, so the step must divide 100 or the reload never happens. With a 1000 ms interval, one
         ' cycle is 52 ticks, about 52 s.
-        If timer_Update_Count = 100 Then
+        If timer_Update_Count = timer_Max_Count Then
             Await StartLoadDataWithProgressBarAccelerationBoolean(Get_SH_Status(frmMain.GLOBAL_PCNID))
 
         End If
