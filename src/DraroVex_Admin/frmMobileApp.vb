@@ -107,14 +107,12 @@ Public Class frmMobileApp
         jsonArray.Add(New JObject(item3))
 
         ' Convert the JSON array to a string
-        Dim jsonText As String = jsonArray.ToString(Newtonsoft.Json.Formatting.None)
-
-        Return jsonText
+        Return jsonArray.ToString(Newtonsoft.Json.Formatting.None)
     End Function
     Private Async Function GetMobileAppSettingsAsync(orgid As Integer, pcnid As Integer) As Task(Of Boolean)
         Dim org_name As String = ""
         Dim json As String = ""
-        Dim count_row As Integer = 0
+        Dim pcn_ena As Integer = 0
         Dim org_logo As Byte() = Nothing
 
         Try
@@ -145,7 +143,7 @@ Public Class frmMobileApp
                             If Await reader.ReadAsync() Then
                                 _id = If(IsDBNull(reader("ID")), 0, CInt(reader("ID")))
                                 _pcnid = If(IsDBNull(reader("PCNID")), 0, CInt(reader("PCNID")))
-                                count_row = If(IsDBNull(reader("PCNENA")), 0, CInt(reader("PCNENA")))
+                                pcn_ena = If(IsDBNull(reader("PCNENA")), 0, CInt(reader("PCNENA")))
                                 json = If(IsDBNull(reader("PHONES")), "", reader("PHONES").ToString())
                                 org_name = If(IsDBNull(reader("NAME")), "", reader("NAME").ToString())
                                 org_logo = If(IsDBNull(reader("IMG")), Nothing, CType(reader("IMG"), Byte()))
@@ -159,7 +157,7 @@ Public Class frmMobileApp
             End Try
 
             '----------------------------------------------------------------fill controll
-            If count_row = 0 Then
+            If pcn_ena = 0 Then
                 Return False
             End If
 
@@ -346,7 +344,7 @@ Public Class frmMobileApp
         ProgressBar.Value = 0
 
         Dim _result As Boolean
-        Dim _thread As Boolean = False
+        Dim _finished As Boolean = False
         Dim _progressSpeed As Integer = 1
         Dim _timerInterval As Integer = 100
 
@@ -362,14 +360,14 @@ Public Class frmMobileApp
                                                     End If
 
                                                     ' Control updates must run on the UI thread, and
-                                                    ' _thread is read there, on the same thread that
+                                                    ' _finished is read there, on the same thread that
                                                     ' sets it.
                                                     Me.Invoke(Sub()
                                                                   ' After completion, each tick adds 1, 3, 5, 7, 9,
                                                                   ' then 10, while the sleep drops by 10 ms down to 10
                                                                   ' ms. From 40, the bar passes 41, 44, 49, 56, 65,
                                                                   ' 75, 85, 95 and reaches 100 in nine ticks.
-                                                                  If Not _thread Then
+                                                                  If Not _finished Then
                                                                       ProgressBar.Value += 1
                                                                   Else
                                                                       ProgressBar.Value = Math.Min(100, ProgressBar.Value + _progressSpeed)
@@ -383,7 +381,7 @@ Public Class frmMobileApp
 
         _result = Await _task
         ' Switches the animation to the accelerating fill.
-        _thread = True
+        _finished = True
         ' Waits for the bar to reach 100, or for the form to go away, so the bar always visibly
         ' completes before the result is returned.
         Await progressTask
