@@ -119,7 +119,7 @@ Partial Public Class frmConfigurator
     ''' </summary>
     Async Private Sub SectionAction(SState As Integer, SectionNum As Integer, AllowArmWithError As Boolean)
         Dim PCNid As Integer = frmMain.GLOBAL_PCNID
-        ShowSplashScreenAsync("Выполнение команды")
+        ShowSplashScreen("Выполнение команды")
         Dim result = Await Action(MODULNUM, PCNid, SectionNum, SState, AllowArmWithError)
 
         CloseSplashScreen()

@@ -402,7 +402,7 @@ Partial Public Class frmConfigurator
     End Function
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        ShowSplashScreenAsync("Сохранение конфигурации зон")
+        ShowSplashScreen("Сохранение конфигурации зон")
         Thread.Sleep(5000)
         CloseSplashScreen()
     End Sub

@@ -51,7 +51,7 @@ Partial Public Class frmConfigurator
     End Sub
 
     ' Показать сплэш-скрин (немодально, в потоке формы)
-    Private Sub ShowSplashScreenAsync(message As String)
+    Private Sub ShowSplashScreen(message As String)
         ShowSplashScreenInternal(message)
     End Sub
 

@@ -10,7 +10,7 @@ Partial Public Class frmConfigurator
 #Region "Чтение DB4"
 
     Private Async Function AsyncReadConfig() As Task
-        ShowSplashScreenAsync("Пожалуйста, подождите...")
+        ShowSplashScreen("Пожалуйста, подождите...")
 
         MODULID = frmMain._MODUL_ID
         'Получим тип модуля.

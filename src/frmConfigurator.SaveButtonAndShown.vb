@@ -11,7 +11,7 @@ Partial Public Class frmConfigurator
                     Exit Sub
                 End If
 
-                ShowSplashScreenAsync("Сохранение конфигурации зон")
+                ShowSplashScreen("Сохранение конфигурации зон")
 
                 If Await fn_SetConfigZone(sessionId, MODULID) Then
                     UpdateSplashCaption(splash, "Обновление данных в объекте!")
@@ -36,7 +36,7 @@ Partial Public Class frmConfigurator
                     MessageBox.Show("Завершите редактирование ячейки перед сохранением.", "Ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Exit Sub
                 End If
-                ShowSplashScreenAsync("Сохранение конфигурации пользователей")
+                ShowSplashScreen("Сохранение конфигурации пользователей")
 
                 If Await fn_SetConfigUser(sessionId, MODULID) Then
                     UpdateSplashCaption(splash, "Конфигурация пользователей успешно сохранена!")

@@ -126,7 +126,7 @@ Partial Public Class frmConfigurator
         ' Saving happens only when the SIM group's values differ from what was loaded.
         If CompareAndAct(GroupBox_SIM) Then
             Try
-                ShowSplashScreenAsync("")
+                ShowSplashScreen("")
 
                 Dim result As Boolean = Await SaveConfigSIMAsync(MODULID, RadioButton_Activ_SIM1, RadioButton_Activ_SIM2, CheckBo_SMS_SIM1, CheckBo_SMS_SIM2, CheckBox_ETH_WIFI)
 

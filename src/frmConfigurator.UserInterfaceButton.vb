@@ -19,7 +19,7 @@ Partial Public Class frmConfigurator
                     ' The choice is captured before the first Await, so the mobile update uses the
                     ' value from the moment of the click.
                     Dim setu = Ch_USER_INTERFACE_ENABLE.Checked
-                    ShowSplashScreenAsync("Устанавливаю интерфейс пользователя!")
+                    ShowSplashScreen("Устанавливаю интерфейс пользователя!")
 
                     success = Await SaveConfigUSERINTERFACEAsync(MODULID, Ch_USER_INTERFACE_ENABLE.Checked)
                     If success Then

@@ -127,7 +127,7 @@ Partial Public Class frmMain
             ' Only modules whose CON cell is 1 and whose ID is positive are reset. Both cells must
             ' hold numeric text or the conversion throws.
             If CDbl(CStr(Me.DataGridView_Moduls.Item("CON", DataGridView_Moduls.CurrentRow.Index).Value)) = 1 AndAlso CDbl(selectedModulId) > 0 Then
-                ShowSplashScreenAsync("Пожалуйста, подождите...")
+                ShowSplashScreen("Пожалуйста, подождите...")
 
                 If Await ResetModul(CInt(selectedModulId)) Then
                     UpdateSplashCaption(splash, "Модуль сброшен!")

@@ -163,7 +163,7 @@ Partial Public Class frmMain
 
 #Region "CONTROLS / BEHAVIOR"
 
-    Private Sub ShowSplashScreenAsync(message As String)
+    Private Sub ShowSplashScreen(message As String)
         ' The splash is shown without a modal loop on the form's own thread, so it exists before
         ' the caller goes on and a close always finds it.
         ShowSplashScreenInternal(message)
