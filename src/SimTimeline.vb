@@ -318,7 +318,7 @@ Public Class SimTimeline
             For Each op In _ops
                 Dim x1 As Single = XOf(op.Starts)
                 Dim x2 As Single = XOf(op.Ends)
-                If x2 < -20 OrElse x1 > Width + 20 Then Continue For
+                If x2 < -20 OrElse x1 > Width + LegendHeight Then Continue For
                 ' Short operations still get a 4 px wide bracket.
                 Dim w As Single = Math.Max(4, x2 - x1)
                 ' The bracket top sits 6 px from the control top, since rowTop is OpsHeight + 2.

@@ -40,6 +40,8 @@ Public Class frmSimRotation
     Private ReadOnly _rangeButtons As New List(Of Button)
     ' Обычный и жирный шрифт кнопок окна: создаются один раз, а не при каждой подсветке.
     Private _rangeFonts As Font()
+    ' Жирный шрифт выделенных состояний в сетке, один на все ячейки.
+    Private _boldFont As Font
 
     ' Коды событий журнала ротации (колонка EVENT).
     Private Const EvStart As Integer = 1
@@ -687,14 +689,11 @@ Public Class frmSimRotation
         End Select
     End Sub
 
-    Private _boldFont As Font
-
     Private Sub Colourise(e As DataGridViewCellFormattingEventArgs, colour As Color, bold As Boolean)
         e.CellStyle.ForeColor = colour
         ' The selection colour is set too, so the state colour stays on the selected row.
         e.CellStyle.SelectionForeColor = colour
         If bold Then
-            ' One bold font serves every formatting event, so none is created per cell.
             If _boldFont Is Nothing Then _boldFont = New Font(dgv.Font, FontStyle.Bold)
             e.CellStyle.Font = _boldFont
         End If
