@@ -6,8 +6,7 @@ Partial Public Class frmObjectCard
 
     Private Async Sub DataGridView_Resp_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView_Resp.CellValueChanged
         Dim dgv As DataGridView = CType(sender, DataGridView)
-        ' A value set while the grid is locked, such as the reset after a failed save, starts no save.
-        If e.RowIndex >= 0 AndAlso TypeOf dgv.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn AndAlso dgv.Enabled Then
+        If e.RowIndex >= 0 AndAlso TypeOf dgv.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then
             Dim col_name As String = dgv.Columns(e.ColumnIndex).Name
             ' Locks the grid so no other checkbox can change while the save runs.
             Me.DataGridView_Resp.Enabled = False
@@ -39,7 +38,10 @@ Partial Public Class frmObjectCard
             End If
             ' Обновляем пользователя в основной таблице
             If Await StartLoadDataWithProgressBarAccelerationBoolean(Me.UpdateUserSection(id_val, list_ckb)) = False Then
+                ' The reset after a failed save starts no second save.
+                RemoveHandler DataGridView_Resp.CellValueChanged, AddressOf DataGridView_Resp_CellValueChanged
                 ckb.Value = False
+                AddHandler DataGridView_Resp.CellValueChanged, AddressOf DataGridView_Resp_CellValueChanged
                 MessageBox.Show("Внимание! Произошла ошибка.", "Информация", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 

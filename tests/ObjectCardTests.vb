@@ -166,6 +166,46 @@ Public Class ObjectCardTests
         OnUi(Sub() card.Close())
     End Sub
 
+    ' Разделы абонента: значение, зафиксированное при перезагрузке списка после сохранения (так Mono заканчивает
+    ' правку флажка при замене DataSource), тоже сохраняется; неудачное сохранение (связь удалена) даёт одно
+    ' сообщение, и сброс флажка второго сохранения не начинает.
+    <Fact>
+    Public Sub Card_ContactPartition_SavedWhenCommittedOnReload_FailedSaveWarnsOnce()
+        Sql("INSERT INTO tbl_CARD_RESP (CARD, RESP, NUM) VALUES (1, 5, 9)")
+        Sql("INSERT INTO tbl_CARD_RESP_OPT (CARD_RESP, OPT, Z1) SELECT ID, 2, 0 FROM tbl_CARD_RESP WHERE CARD = 1 AND RESP = 5")
+        Try
+            Dim card = OpenCard(1)
+            Dim r = card.DataGridView_Resp
+            Dim committed As Object = Nothing
+            OnUi(Sub()
+                     Dim commit As DataGridViewBindingCompleteEventHandler = Nothing
+                     commit = Sub()
+                                  RemoveHandler r.DataBindingComplete, commit
+                                  committed = r.DataSource
+                                  r.Rows(0).Cells("Z2").Value = 0
+                              End Sub
+                     AddHandler r.DataBindingComplete, commit
+                     r.CurrentCell = r.Rows(0).Cells("Z2")
+                     r.Rows(0).Cells("Z2").Value = 1
+                 End Sub)
+            ' Второе сохранение перечитывает список в новую таблицу.
+            Assert.True(WaitUntil(Function() OnUi(Function() r.Enabled AndAlso committed IsNot Nothing AndAlso r.DataSource IsNot committed)))
+            Assert.Equal(0, CInt(Sql("SELECT max(Z2) FROM tbl_CARD_RESP_OPT WHERE CARD_RESP = 1")(0)))
+
+            Dim orlov = Rows(r, "FIO").IndexOf("Орлов Дмитрий Павлович")
+            Sql("DELETE FROM tbl_CARD_RESP WHERE CARD = 1 AND RESP = 5")
+            Post(Sub() r.Rows(orlov).Cells("Z1").Value = 1)
+            Assert.Contains("Внимание! Произошла ошибка.", Answer(DialogResult.OK))
+            Assert.False(WaitUntil(Function() OpenForms().Any(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible), 3))
+            Assert.True(WaitUntil(Function() OnUi(Function() r.Enabled) AndAlso Not Rows(r, "FIO").Contains("Орлов Дмитрий Павлович")))
+            OnUi(Sub() card.Close())
+        Finally
+            Sql("DELETE FROM tbl_CARD_RESP WHERE CARD = 1 AND RESP = 5")
+            Sql("DELETE FROM tbl_CARD_RESP_OPT WHERE CARD_RESP NOT IN (SELECT ID FROM tbl_CARD_RESP)")
+            Sql("UPDATE tbl_CARD_RESP_OPT SET Z2 = 1 WHERE CARD_RESP = 1")
+        End Try
+    End Sub
+
     ' Справочник "Абоненты": поиск, добавление, правка, удаление из списка, отсортированного по телефону.
     <Fact>
     Public Sub Respons_SearchAddEditDelete()
