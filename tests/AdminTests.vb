@@ -119,7 +119,7 @@ Public Class AdminTests
             OnUi(Sub() f.txb_IP1.Text = "10.0.0.256")
             Post(Sub() f.ValidateChildren())
             Assert.Equal("Части IP-адреса должны быть от 0 до 255.", Answer(DialogResult.OK))
-            Assert.False(WaitUntil(Function() OpenForms().Any(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible), 2))
+            Assert.False(WaitUntil(Function() ShownMessageBox() IsNot Nothing, 2))
             OnUi(Sub() f.txb_IP1.Text = "127.0.0.1")
             ' Очищенный адрес, прочитанный из базы, больше не считается заполненным.
             OnUi(Sub()

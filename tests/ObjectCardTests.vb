@@ -196,7 +196,7 @@ Public Class ObjectCardTests
             Sql("DELETE FROM tbl_CARD_RESP WHERE CARD = 1 AND RESP = 5")
             Post(Sub() r.Rows(orlov).Cells("Z1").Value = 1)
             Assert.Contains("Внимание! Произошла ошибка.", Answer(DialogResult.OK))
-            Assert.False(WaitUntil(Function() OpenForms().Any(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible), 3))
+            Assert.False(WaitUntil(Function() ShownMessageBox() IsNot Nothing, 3))
             Assert.True(WaitUntil(Function() OnUi(Function() r.Enabled) AndAlso Not Rows(r, "FIO").Contains("Орлов Дмитрий Павлович")))
             OnUi(Sub() card.Close())
         Finally

@@ -86,11 +86,16 @@ Public Module Ui
         Return found
     End Function
 
+    ' Открытый сейчас MessageBox или Nothing.
+    Public Function ShownMessageBox() As Form
+        Return OpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+    End Function
+
     ' Ждёт MessageBox, закрывает его ответом answer и возвращает его текст.
     Public Function Answer(answerResult As DialogResult, Optional seconds As Integer = 30) As String
         Dim box As Form = Nothing
         Assert.True(WaitUntil(Function()
-                                  box = OpenForms().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso f.Visible)
+                                  box = ShownMessageBox()
                                   Return box IsNot Nothing
                               End Function, seconds), "Сообщение не появилось")
         Dim text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box))

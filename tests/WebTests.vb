@@ -100,7 +100,7 @@ Public Class WebTests
         Enter(f, "user@zenlaria.local", "Passw0rd!", f.BtnOkRegistration)
         Assert.Equal("Пользователь с таким E-mail существует!", Answer(DialogResult.OK))
         ' Отказ не ведёт к попытке зарегистрировать тот же адрес и второму сообщению.
-        Assert.False(WaitUntil(Function() OpenForms().Any(Function(x) x.GetType().Name = "MessageBoxForm" AndAlso x.Visible), 3))
+        Assert.False(WaitUntil(Function() ShownMessageBox() IsNot Nothing, 3))
     End Sub
 
     <Fact>
